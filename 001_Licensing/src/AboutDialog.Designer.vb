@@ -33,7 +33,7 @@ Partial Public Class AboutDialog
         'TitleLabel
         '
         Me.TitleLabel.AutoSize = True
-        Me.TitleLabel.Font = New System.Drawing.Font(StringTable.ReadTextAt298(), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.TitleLabel.Font = New System.Drawing.Font(CStr(StringTable.ReadTextAt298()), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TitleLabel.Location = New System.Drawing.Point(16, 16)
         Me.TitleLabel.Name = StringTable.ReadTextAt1006()
         Me.TitleLabel.Size = New System.Drawing.Size(441, 13)
@@ -43,7 +43,7 @@ Partial Public Class AboutDialog
         'DescriptionLabel
         '
         Me.DescriptionLabel.AutoSize = True
-        Me.DescriptionLabel.Font = New System.Drawing.Font(StringTable.ReadTextAt298(), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.DescriptionLabel.Font = New System.Drawing.Font(CStr(StringTable.ReadTextAt298()), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.DescriptionLabel.Location = New System.Drawing.Point(16, 48)
         Me.DescriptionLabel.Name = StringTable.ReadTextAt312()
         Me.DescriptionLabel.Size = New System.Drawing.Size(511, 26)
@@ -53,7 +53,7 @@ Partial Public Class AboutDialog
         'FooterLabel
         '
         Me.FooterLabel.AutoSize = True
-        Me.FooterLabel.Font = New System.Drawing.Font(StringTable.ReadTextAt298(), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.FooterLabel.Font = New System.Drawing.Font(CStr(StringTable.ReadTextAt298()), 9.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.FooterLabel.Location = New System.Drawing.Point(16, 104)
         Me.FooterLabel.Name = StringTable.ReadTextAt1534()
         Me.FooterLabel.Size = New System.Drawing.Size(392, 13)

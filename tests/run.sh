@@ -1,0 +1,8 @@
+#!/usr/bin/env bash
+# Builds everything and runs all tests under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+dotnet build tests/Tests.vbproj -c Release -nologo -v q
+runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+xvfb-run -a mono "$runner" tests/bin/Release/net48/Tests.dll

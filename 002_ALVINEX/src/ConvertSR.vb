@@ -37,7 +37,7 @@ Public Class ConvertSR
 
         Dim ConvErrFlag As Boolean
         Dim t As Autodesk.Revit.DB.Transaction = Nothing
-        Dim tg As New Autodesk.Revit.DB.TransactionGroup(doc, EncodedStringTable.DecodeAt128Len6())
+        Dim tg As New Autodesk.Revit.DB.TransactionGroup(doc, EncodedStringTable.DecodeAt128Len16())
         ConvErrFlag = False
         ' Started outside the Try, so if Start fails the exception goes straight to the caller.
         tg.Start()

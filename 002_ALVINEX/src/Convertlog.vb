@@ -24,6 +24,39 @@ Public Class Convertlog
         Friend Sub AddItem(ByVal stData As String)
             Me.LogItem.Add(stData)
         End Sub
+        ''' <summary>
+        ''' Starts the log of a conversion run: an empty collection, as ResetItems.
+        ''' </summary>
+        Friend Sub StartFunc()
+            Me.LogItem = New List(Of String)
+        End Sub
+        ''' <summary>
+        ''' Other names of AddItem used by the callers; each adds one line to LogItem.
+        ''' </summary>
+        Friend Sub Wm(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub Add(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub AddLogItem(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub AddMessage(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub LogWrite(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub WriteLine(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub WriteMessage(ByVal stData As String)
+            AddItem(stData)
+        End Sub
+        Friend Sub WriteToLog(ByVal stData As String)
+            AddItem(stData)
+        End Sub
     End Structure
     ''' <summary>
     ''' This is a shared field, so there is one log per process. Methods called on it change the

@@ -22,11 +22,11 @@ Public Class DataIO
 
         '入力データ:SScalc
         iFileName = sPath
-        ' Names holding ¥ are appended as is; others get ¥ plus JobExtension of the job name.
-        If InStr(File, "¥") <> 0 Then
+        ' Names holding the path separator are appended as is; others get the separator plus JobExtension of the job name.
+        If InStr(File, App.Resources.EncodedStringTable.DecodeAt1072Len2()) <> 0 Then
             iFileName = iFileName & File
         Else
-            iFileName = iFileName & File & "¥" & BasicTool.JobExtension(sName)
+            iFileName = iFileName & File & App.Resources.EncodedStringTable.DecodeAt1072Len2() & BasicTool.JobExtension(sName)
         End If
         Dim sDir As String = Path.GetDirectoryName(iFileName)
         ' Nothing (root path) or empty (no folder part) skips creation.

@@ -30,6 +30,9 @@ Public Class DoSIRCAD
     Friend Enum ConvertModeEnum As Integer
         Normal = 0
         Difference = 1
+        ' Other names of Normal used by the callers.
+        All = Normal
+        Initial = Normal
     End Enum
     Friend Shared ConvertMode As ConvertModeEnum = ConvertModeEnum.Normal
 

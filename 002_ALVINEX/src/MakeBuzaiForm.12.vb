@@ -230,7 +230,7 @@ Partial Public Class MakeBuzaiForm
                 Dim analyticalMember As AnalyticalMember = AnalyticalMember.Create(doc, Line.CreateBound(startPoint, endPoint))
 
                 If analyticalMember IsNot Nothing Then
-                    Dim modelParam As Parameter = analyticalMember.get_Parameter(BuiltInParameter.STRUCTURAL_ANALYTICAL_MODEL)
+                    Dim modelParam As Parameter = analyticalMember.Parameter(BuiltInParameter.STRUCTURAL_ANALYTICAL_MODEL)
 
                     If modelParam IsNot Nothing Then
                         modelParam.Set(1)
@@ -264,7 +264,7 @@ Partial Public Class MakeBuzaiForm
             Else
                 ' Other columns take the angle as a negated bend direction, set only when
                 ' writable.
-                Dim angPara As Parameter = ins.get_Parameter(BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE)
+                Dim angPara As Parameter = ins.Parameter(BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE)
                 If angPara IsNot Nothing AndAlso angPara.IsReadOnly = False Then
                     angPara.Set(-ConvertTool.Ang2Rad(angle))
                 End If

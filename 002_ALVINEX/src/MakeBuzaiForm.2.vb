@@ -585,11 +585,11 @@ Partial Public Class MakeBuzaiForm
                         ' other index only the rebar family symbol. Only instances of those
                         ' families can reach deleteList.
                         If i = 4 Then
-                            BraceCandidates(i).RemoveAll(Function(e) Not (e.Instance.Symbol.FamilyName = SIRCADdata.RCWallSymbolNew.FamilyName))
+                            BraceCandidates(i).RemoveAll(Function(e) Not (TryCast(e.Instance, FamilyInstance)?.Symbol.FamilyName = SIRCADdata.RCWallSymbolNew?.FamilyName))
                         ElseIf i = 5 Then
-                            BraceCandidates(i).RemoveAll(Function(e) Not (e.Instance.Symbol.FamilyName = SIRCADdata.DSWallSymbol.FamilyName))
+                            BraceCandidates(i).RemoveAll(Function(e) Not (TryCast(e.Instance, FamilyInstance)?.Symbol.FamilyName = SIRCADdata.DSWallSymbol?.FamilyName))
                         Else
-                            BraceCandidates(i).RemoveAll(Function(e) Not (e.Instance.Symbol.FamilyName = SIRCADdata.RebarFamilySymbolNew.FamilyName))
+                            BraceCandidates(i).RemoveAll(Function(e) Not (TryCast(e.Instance, FamilyInstance)?.Symbol.FamilyName = SIRCADdata.RebarFamilySymbolNew?.FamilyName))
                         End If
                     End If
 

@@ -646,7 +646,7 @@ Partial Public Class MakeBuzaiForm
 
                     Dim analymemb = AnalyticalMember.Create(document, Line.CreateBound(p1, p2))
                     If Not analymemb Is Nothing Then
-                        Dim p = analymemb.get_Parameter(BuiltInParameter.STRUCTURAL_ANALYSIS_RESULT_SCHEMA)
+                        Dim p = analymemb.Parameter(BuiltInParameter.STRUCTURAL_ANALYSIS_RESULT_SCHEMA)
                         If p IsNot Nothing Then
                             p.Set(3)
                         End If
@@ -664,7 +664,7 @@ Partial Public Class MakeBuzaiForm
 
         '２－３）解析線グループ構造合成文字の設定
 
-        Dim paramGroup As Parameter = pNewElement.get_Parameter(BuiltInParameter.STRUCTURAL_ANALYTICS_GROUP)
+        Dim paramGroup As Parameter = pNewElement.Parameter(BuiltInParameter.STRUCTURAL_ANALYTICS_GROUP)
         If Not paramGroup Is Nothing AndAlso (Not paramGroup.IsReadOnly) Then
             paramGroup.Set(8)
             document.Regenerate()
@@ -675,7 +675,7 @@ Partial Public Class MakeBuzaiForm
         ' New elements always get their offsets; reused ones get them only with ConvertFlags(4).
         If ConvertFlags(4) OrElse allchange Then
 
-            Dim paramOffset1 = pNewElement.get_Parameter(BuiltInParameter.Z_OFFSET_VALUE)
+            Dim paramOffset1 = pNewElement.Parameter(BuiltInParameter.Z_OFFSET_VALUE)
 
             If paramOffset1 IsNot Nothing AndAlso (Not paramOffset1.IsReadOnly) Then
 
@@ -690,7 +690,7 @@ Partial Public Class MakeBuzaiForm
             End If
 
 
-            Dim paramOffset2 = pNewElement.get_Parameter(BuiltInParameter.Z_OFFSET_VALUE_AT_END)
+            Dim paramOffset2 = pNewElement.Parameter(BuiltInParameter.Z_OFFSET_VALUE_AT_END)
             If paramOffset2 IsNot Nothing AndAlso Not paramOffset2.IsReadOnly Then
 
                 If Abs(inch2mm(paramOffset2.AsDouble) - zz33) > 0.00001 Then

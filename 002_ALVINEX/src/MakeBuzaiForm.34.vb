@@ -503,6 +503,11 @@ Partial Public Class MakeBuzaiForm
         Wall
         Slab
         Foundation
+        ' Aliases (no slots of their own: the value indexes the 7 per-kind lists).
+        BBS = Beam
+        FoundationGirder = Beam
+        HiddenBeam = Beam
+        SGJ = Girder
     End Enum
 
     ''' <summary>

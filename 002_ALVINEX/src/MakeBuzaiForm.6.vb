@@ -87,12 +87,12 @@ Partial Public Class MakeBuzaiForm
         qB.Kai2 = iti
         qB.Kui_Level = SIRCADdata.FFS.KUIDep
 
-        ' Rebar data is filled only when a pile table row matches both the key and the unmapped
-        ' pile family name. Otherwise the rebar lists keep their prior values and SetKuiParameters
+        ' Rebar data is filled only when a pile table row's KisoFugo matches the key. Otherwise the
+        ' rebar lists keep their prior values and SetKuiParameters
         ' stops after the level.
-        If SIRCADdata.KUIsta.Any(Function(p) p.EarthQuakeForce = GumiKey AndAlso p.CANName = EncodedStringTable.DecodeKuiFamilyName()) Then
+        If SIRCADdata.KUIsta.Any(Function(p) p.KisoFugo = GumiKey) Then
 
-            Dim pKui = SIRCADdata.KUIsta.First(Function(p) p.EarthQuakeForce = GumiKey AndAlso p.CANName = EncodedStringTable.DecodeKuiFamilyName())
+            Dim pKui = SIRCADdata.KUIsta.First(Function(p) p.KisoFugo = GumiKey)
             ' The first index picks top (0) or foot (1); the second index 1 and 2 give list
             ' entries 0 and 1, so every list here has exactly two entries.
             qB.D_main_Top = New List(Of Integer) From {pKui.SelectKindValue(0, 1), pKui.SelectKindValue(0, 2)}

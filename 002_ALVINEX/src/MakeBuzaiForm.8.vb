@@ -16,7 +16,7 @@ Partial Public Class MakeBuzaiForm
     ''' Places a new column for polygon N, or updates an existing one in Difference mode, between
     ''' level Kai_No and a top level. Returns Nothing if placement or rotation fails.
     ''' </summary>
-    Private Function SetColumn_Zure(ByVal app As UIApplication, ByVal doc As Document, ByVal col_FamilySymbol As FamilySymbol _
+    Private Function PlaceColumnInstance(ByVal app As UIApplication, ByVal doc As Document, ByVal col_FamilySymbol As FamilySymbol _
     , ByVal N As Integer, ByVal BuzaiPrintNum1 As Integer, ByVal BuzaiPrintNum2 As Integer, ByVal Kai_No As Integer _
      , ByRef prtnum As Integer, ByVal Haba_Fuku_Flag As Boolean _
      , ByVal Compl_param As CCCRC_TypeParam _

@@ -68,14 +68,14 @@ Partial Public Class MakeTekinForm
 
                     Dim allok As Boolean = True
                     Dim paraeleme As Autodesk.Revit.DB.Parameter
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_BAR_DIAMETER)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_BAR_DIAMETER)
                     If Not paraeleme Is Nothing Then
                         If Abs(paraeleme.AsDouble - ConvertTool.mm2inch(pid)) < 0.00001 Then
                         Else
                             allok = False
                         End If
                     End If
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER)
                     If Not paraeleme Is Nothing Then
                         ' Style 0 checks only the standard bend diameter. A positive style checks
                         ' the hook and stirrup bend diameters. A negative style checks neither.
@@ -91,7 +91,7 @@ Partial Public Class MakeTekinForm
                             End If
                         End If
                     End If
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_STANDARD_HOOK_BEND_DIAMETER)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_STANDARD_HOOK_BEND_DIAMETER)
                     If Not paraeleme Is Nothing Then
                         If iFrameStyle > 0 Then
                             If Abs(paraeleme.AsDouble - ConvertTool.mm2inch((diam * zanopman) - (pid - diam))) < 0.00001 Then
@@ -102,7 +102,7 @@ Partial Public Class MakeTekinForm
                             End If
                         End If
                     End If
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER)
                     If Not paraeleme Is Nothing Then
                         If iFrameStyle > 0 Then
                             If Abs(paraeleme.AsDouble - ConvertTool.mm2inch((diam * zanopman) - (pid - diam))) < 0.00001 Then
@@ -117,7 +117,7 @@ Partial Public Class MakeTekinForm
 
                     ' The material is written to every name-matching type examined here, before
                     ' the accept test, so a type that is then rejected is changed too.
-                    paraeleme = retB.get_Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
+                    paraeleme = retB.Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
                     If Not paraeleme Is Nothing Then
                         If matIdx >= 0 Then
                             Dim map As MaterialMap = RevitUtils.m_other(matIdx)
@@ -174,12 +174,12 @@ Partial Public Class MakeTekinForm
             zanopman = SelectMageDepth(diam, iFrameStyle)
             For Each para As Parameter In zanobar.Parameters
                 Dim zzz0 As String = para.Definition.Name
-                para = zanobar.get_Parameter(BuiltInParameter.REBAR_BAR_DIAMETER)
+                para = zanobar.Parameter(BuiltInParameter.REBAR_BAR_DIAMETER)
                 If Not para Is Nothing Then
                     para.Set(ConvertTool.mm2inch(pid))
                 End If
 
-                para = zanobar.get_Parameter(BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER)
+                para = zanobar.Parameter(BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER)
                 If Not para Is Nothing Then
                     If iFrameStyle = 0 Then
                         Dim y2v1 As Double = 0
@@ -187,7 +187,7 @@ Partial Public Class MakeTekinForm
                         para.Set(y2v1)
                     End If
                 End If
-                para = zanobar.get_Parameter(BuiltInParameter.REBAR_STANDARD_HOOK_BEND_DIAMETER)
+                para = zanobar.Parameter(BuiltInParameter.REBAR_STANDARD_HOOK_BEND_DIAMETER)
                 If Not para Is Nothing Then
                     If iFrameStyle > 0 Then
                         Dim y2v1 As Double = 0
@@ -195,7 +195,7 @@ Partial Public Class MakeTekinForm
                         para.Set(y2v1)
                     End If
                 End If
-                para = zanobar.get_Parameter(BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER)
+                para = zanobar.Parameter(BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER)
                 If Not para Is Nothing Then
                     If iFrameStyle > 0 Then
                         Dim y2v1 As Double = 0
@@ -204,7 +204,7 @@ Partial Public Class MakeTekinForm
                     End If
                 End If
 
-                para = zanobar.get_Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
+                para = zanobar.Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
                 If Not para Is Nothing Then
                     If matIdx >= 0 Then
                         Dim map As MaterialMap = RevitUtils.m_other(matIdx)
@@ -256,7 +256,7 @@ Partial Public Class MakeTekinForm
                         End If
                     End If
                     Dim paraeleme As Parameter = Nothing
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_HOOK_LINE_LEN_FACTOR)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_HOOK_LINE_LEN_FACTOR)
                     ' A zero hookbendmm accepts any line length factor.
                     If Abs(hookbendmm) > 0.00001 Then
                         If Abs(paraeleme.AsDouble - hookbendmm) < 0.00001 Then
@@ -267,7 +267,7 @@ Partial Public Class MakeTekinForm
                     End If
 
 
-                    paraeleme = retB.get_Parameter(BuiltInParameter.REBAR_HOOK_STYLE)
+                    paraeleme = retB.Parameter(BuiltInParameter.REBAR_HOOK_STYLE)
                     If paraeleme.AsInteger = iFrameStyle Then
                     Else
                         allok = False
@@ -297,13 +297,13 @@ Partial Public Class MakeTekinForm
                     Dim HA0v1 As Double = ConvertTool.Ang2Rad(hooknm)
                     Dim paraeleme As Parameter = Nothing
 
-                    paraeleme = zanobar.get_Parameter(BuiltInParameter.REBAR_HOOK_ANGLE)
+                    paraeleme = zanobar.Parameter(BuiltInParameter.REBAR_HOOK_ANGLE)
                     If Not paraeleme Is Nothing Then
                         paraeleme.Set(HA0v1)
                     End If
 
                     paraeleme = Nothing
-                    paraeleme = zanobar.get_Parameter(BuiltInParameter.REBAR_HOOK_LINE_LEN_FACTOR)
+                    paraeleme = zanobar.Parameter(BuiltInParameter.REBAR_HOOK_LINE_LEN_FACTOR)
                     If Not paraeleme Is Nothing Then
                         If Abs(hookbendmm) > 0.00001 Then
                             ' A size beyond 99 is stored as 99, so 150 and -150 both become 99.
@@ -313,7 +313,7 @@ Partial Public Class MakeTekinForm
                             paraeleme.Set(hookbendmm)
                         End If
                     End If
-                    paraeleme = zanobar.get_Parameter(BuiltInParameter.REBAR_HOOK_STYLE)
+                    paraeleme = zanobar.Parameter(BuiltInParameter.REBAR_HOOK_STYLE)
                     If Not paraeleme Is Nothing Then
                         paraeleme.Set(iFrameStyle)
                     End If
@@ -751,7 +751,7 @@ Partial Public Class MakeTekinForm
             End If
 
             Dim sp0sdhk As Parameter = Nothing
-            sp0sdhk = boltplate.get_Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM)
+            sp0sdhk = boltplate.Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM)
             If Not sp0sdhk Is Nothing Then
                 ' This is the offset from the level: CpntLoc at 3500 mm on a level at 3000 mm
                 ' gives 500 mm. A refused set is logged and placement carries on.

@@ -51,6 +51,13 @@ Public Class SIRCADdata
     Public Shared JobDataPath As String '20140815
     Public Shared TablePath As String
     Public Shared FamilyPath As String
+    ''' <summary>
+    ''' Family types whose leftover instances the difference pass deletes (RC wall, DS wall, rebar).
+    ''' Nothing until assigned.
+    ''' </summary>
+    Public Shared RCWallSymbolNew As Autodesk.Revit.DB.FamilySymbol
+    Public Shared DSWallSymbol As Autodesk.Revit.DB.FamilySymbol
+    Public Shared RebarFamilySymbolNew As Autodesk.Revit.DB.FamilySymbol
 
     ''' <summary>
     ''' Init zeroes these counts. GLpos and Z1level are not reset by Init and keep the previous

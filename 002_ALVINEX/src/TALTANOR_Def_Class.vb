@@ -50,7 +50,7 @@ Public Class TALTANOR_Revit
 
         ' These arrays are parallel and indexed by ix. Adding a button means extending all five.
         Dim bNames As String() = {Commons.AddinFolderName, EncodedStringTable.DecodeAt15096Len16(), EncodedStringTable.DecodeAt17760Len14(), EncodedStringTable.DecodeAt10910Len10()}
-        Dim bClasses As String() = {EncodedStringTable.DecodeAt128Len6(), EncodedStringTable.DecodeAt14806Len18(), EncodedStringTable.DecodeAt14568Len22(), EncodedStringTable.DecodeAt14482Len10()}
+        Dim bClasses As String() = {EncodedStringTable.DecodeAt128Len16(), EncodedStringTable.DecodeAt14806Len18(), EncodedStringTable.DecodeAt14568Len22(), EncodedStringTable.DecodeAt14482Len10()}
         Dim bDescription As String() = {Commons.YearFolderName, "", "", ""}
         Dim bLongDescription As String() = {"", "", "", ""}
         Dim bSeparator As Boolean() = {True, True, False, False}

@@ -1,5 +1,7 @@
 Imports Autodesk.Revit.UI
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>The ribbon job: what OnStartup builds through the Revit stand-in, and the paths the buttons' commands use.</summary>
 Public Class RibbonTests
 

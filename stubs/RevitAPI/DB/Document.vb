@@ -218,7 +218,7 @@ Namespace Autodesk.Revit.DB
             Return prefix & n
         End Function
 
-        ' A new project: project information and the few types a structural template brings.
+        ' A new project: project information, a level and the few types a structural template brings.
         Friend Sub Seed()
             Loading = True
             Dim add = Sub(e As Element, name As String, cat As Integer)
@@ -230,6 +230,7 @@ Namespace Autodesk.Revit.DB
             Dim fp As New ViewFamilyType : fp.Data("ViewFamily") = CInt(ViewFamily.FloorPlan) : add(fp, "Floor Plan", 0)
             Dim sp As New ViewFamilyType : sp.Data("ViewFamily") = CInt(ViewFamily.StructuralPlan) : add(sp, "Structural Plan", 0)
             add(New LevelType, "Level Head", BuiltInCategory.OST_Levels)
+            Dim lv As New Level : lv.Data("Elevation") = 0.0 : lv.Data("TypeId") = NextId - 1 : add(lv, "Level 1", BuiltInCategory.OST_Levels)
             add(New GridType, "Grid Head", BuiltInCategory.OST_Grids)
             Dim wt As New WallType : wt.Data("Kind") = CInt(WallKind.Basic)
             wt.SetCompoundStructure(CompoundStructure.CreateSingleLayerCompoundStructure(MaterialFunctionAssignment.Structure, 200 / 304.8, New ElementId(-1)))

@@ -1,0 +1,255 @@
+Imports System.IO
+Imports System.Text
+Imports System.Windows.Forms
+Imports ALVINEX
+Imports App.Resources
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+
+''' <summary>
+''' The conversion on a small job folder made here: ReadDataForm's read steps into SIRCADdata, then
+''' ConvertSR.Convert_new on a stand-in document (levels and grids). The add-in's message boxes are
+''' answered No (their texts are kept), so no modal dialog waits for a user.
+''' </summary>
+<Collection("AddinSharedState")>
+Public Class ConversionTests
+    Implements IDisposable
+
+    Private ReadOnly folders As New List(Of String)
+    Private ReadOnly messages As New List(Of String)
+    Private ReadOnly errors As New List(Of Exception)
+    Private ReadOnly activated As New HashSet(Of Form)
+    Private ReadOnly results As New Dictionary(Of Form, DialogResult)
+    Private WithEvents closer As Timer
+
+    Public Sub New()
+        AddHandler Application.ThreadException, AddressOf OnThreadException
+        closer = New Timer With {.Interval = 200}
+        closer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        closer.Stop()
+        closer.Dispose()
+        RemoveHandler Application.ThreadException, AddressOf OnThreadException
+        Environment.SetEnvironmentVariable("LINK_ANSWERS", Nothing)
+        For Each folder As String In folders
+            Directory.Delete(folder, True)
+        Next
+    End Sub
+
+    Private Sub OnThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        errors.Add(e.Exception)
+    End Sub
+
+    ''' <summary>
+    ''' Plays the window manager's and the user's part. Xvfb has no window manager, so a shown
+    ''' dialog is never activated: the add-in's forms (which work in Activated) are activated here,
+    ''' once each. Every message box is answered No and its text kept.
+    ''' </summary>
+    Private Sub closer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles closer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.Visible AndAlso f.GetType().Assembly Is GetType(TALTANOR).Assembly AndAlso activated.Add(f) Then
+                AddHandler f.FormClosing, AddressOf KeepDialogResult
+                f.BeginInvoke(New Action(Of Form)(AddressOf Activate), f)
+            ElseIf f.GetType().Name.Contains("MessageBox") Then
+                messages.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                f.DialogResult = DialogResult.No
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Raises the form's Activated (posted, so that the timer goes on ticking while the form
+    ''' works). A form whose work throws would wait for ever: it is closed as a failed step.
+    ''' </summary>
+    Private Sub Activate(ByVal f As Form)
+        Try
+            GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+        Catch ex As Reflection.TargetInvocationException
+            errors.Add(ex.InnerException)
+            f.Tag = ""
+            f.DialogResult = DialogResult.Abort
+            f.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Mono's Form raises the closing events as soon as DialogResult is set on a modal form, and a
+    ''' cancelled close clears it again (.NET only sets it; the dialog loop closes later). The add-in's
+    ''' forms set their result while their FormClosing still cancels and close afterwards, so the
+    ''' result they set last is put back when the close goes through, as .NET would return it.
+    ''' </summary>
+    Private Sub KeepDialogResult(ByVal sender As Object, ByVal e As FormClosingEventArgs)
+        Dim f As Form = DirectCast(sender, Form)
+        If f.DialogResult <> DialogResult.None Then
+            results(f) = f.DialogResult
+        ElseIf Not e.Cancel AndAlso results.ContainsKey(f) Then
+            Dim field As Reflection.FieldInfo = GetType(Form).GetField("dialog_result", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If field IsNot Nothing Then field.SetValue(f, results(f))
+        End If
+    End Sub
+
+#Region "Job folder"
+    ''' <summary>
+    ''' A job folder, with the link helper beside the add-in answering the options (line 1 accepts;
+    ''' every member kind, rebar and the clearing of the model left off).
+    ''' </summary>
+    Private Function NewJob() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "ConversionTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        folders.Add(folder)
+        DoSIRCAD.GetExePath(GetType(TALTANOR).Assembly.Location)
+        DoSIRCAD.tempFolder = folder & EncodedStringTable.DecodeAt1072Len2()
+        Dim answerFile As String = DoSIRCAD.tempFolder & "answers.txt"
+        Dim values(57) As Double
+        values(0) = 1
+        File.WriteAllText(answerFile, "options=" & String.Join(",", values))
+        Environment.SetEnvironmentVariable("LINK_ANSWERS", answerFile)
+        SCNPCheck.QuavoniaFlag = 2
+        DoSIRCAD.ConvertMode = DoSIRCAD.ConvertModeEnum.Normal
+        SIRCADdata.JobName = "Sample"
+        SIRCADdata.JobDataPath = folder & EncodedStringTable.DecodeAt1072Len2()
+        Return folder
+    End Function
+
+    ''' <summary>A text as the readers take it: Int32 character count, then the characters.</summary>
+    Private Shared Sub WriteText(ByVal w As BinaryWriter, ByVal text As String)
+        w.Write(text.Length)
+        w.Write(Encoding.ASCII.GetBytes(text))
+    End Sub
+
+    ''' <summary>
+    ''' The grid and level file (layout in SIRCADReadKEI): 2 x 2 spans, two storeys (three levels
+    ''' 1FL, 2FL, RFL), the ground 150 below 1FL.
+    ''' </summary>
+    Private Shared Sub WriteGridFile(ByVal fileName As String)
+        Using w As New BinaryWriter(File.Create(fileName))
+            w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))
+            ' Type, Xspan, Yspan, Zkai1 (above ground), Zkai2 (basement), Zkai3 (penthouse), KKAI
+            For Each v As Short In {1S, 2S, 2S, 2S, 0S, 0S, 1S}
+                w.Write(v)
+            Next
+            w.Write(-150L)  ' GL
+            w.Write(0S)     ' NearL
+            For i As Short = 1 To 3 + 3 + 3
+                w.Write(i)  ' span name codes
+            Next
+            For Each v As Double In {0, 6000, 12000, 0, 5000, 10000, 0, 3500, 7000}
+                w.Write(v)
+            Next
+            For Each name As String In {"X1", "X2", "X3", "Y1", "Y2", "Y3", "1FL", "2FL", "RFL"}
+                WriteText(w, name)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The polygon file ReadPoly reads after the link helper: 32 header bytes and no polygon.</summary>
+    Private Shared Sub WriteEmptyPolygonFile(ByVal fileName As String)
+        Using w As New BinaryWriter(File.Create(fileName))
+            w.Write(New Byte(31) {})
+            w.Write(0)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The job's files, the options and the read as DoSIRCAD.Convert_SircadData runs them: the
+    ''' options through the link helper, SIRCADdata.Init, then ReadDataForm.
+    ''' </summary>
+    Private Function ReadJob(Optional ByVal withPolygons As Boolean = True) As DialogResult
+        NewJob()
+        Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
+        WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
+        If withPolygons Then WriteEmptyPolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
+        SIRCADdata.Init()
+        Using form As New ReadDataForm()
+            Return form.ShowDialog()
+        End Using
+    End Function
+#End Region
+
+    ''' <summary>
+    ''' Of the read steps only the grid and level file (ReadSpan) and the polygon file (ReadPoly,
+    ''' after the link helper) must be there: every STA reader gives -1 (no data) for missing files,
+    ''' which ReadSTA lets pass, the HAI readers are not checked, and the rebar step runs only with
+    ''' the rebar option (line 33).
+    ''' </summary>
+    <Fact>
+    Public Sub ReadDataFormReadsAHandMadeJobIntoSIRCADdata()
+        Assert.Equal(DialogResult.OK, ReadJob())
+
+        Assert.Empty(messages)
+        Assert.Empty(errors)
+        Assert.False(SIRCADdata.ConvRebar)
+        Assert.False(ConvertSIRCADSettingData.RChaiFlag)
+        Assert.Equal({2, 2, 2}, {SIRCADdata.Nspx, SIRCADdata.Nspy, SIRCADdata.Nspz})
+        Assert.Equal({"X1", "X2", "X3"}, SIRCADdata.Tnam.X.Skip(1))
+        Assert.Equal({"Y1", "Y2", "Y3"}, SIRCADdata.Tnam.Y.Skip(1))
+        Assert.Equal({"1FL", "2FL", "RFL"}, SIRCADdata.Tnam.Z.Skip(1))
+        Assert.Equal({0.0, 6000, 12000}, SIRCADdata.BasicGrid.Xpos.Skip(1))
+        Assert.Equal({0.0, 3500, 7000}, SIRCADdata.BasicGrid.Zpos.Skip(1))
+        Assert.Equal(150.0, SIRCADdata.Z0level)
+        Assert.Equal(0, SIRCADdata.Polygon3DArrayNewNum)
+        Assert.Equal(0, UBound(SIRCADdata.RCsta))
+    End Sub
+
+    ''' <summary>Without the polygon file ReadPoly fails: the read ends with its message and Abort.</summary>
+    <Fact>
+    Public Sub ReadDataFormFailsWithoutThePolygonFile()
+        Assert.Equal(DialogResult.Abort, ReadJob(withPolygons:=False))
+
+        Assert.Single(messages)
+        Assert.Equal(2, SIRCADdata.Nspx)
+    End Sub
+
+    ''' <summary>
+    ''' A new stand-in project (its template level is renamed 1FL), set up as TALTANOR.Execute
+    ''' sets RevitData for a structural Revit, and the lists Convert_SircadData clears before
+    ''' Convert_new.
+    ''' </summary>
+    Private Shared Function NewDocument() As Document
+        Dim app As New Autodesk.Revit.ApplicationServices.Application()
+        Dim doc As Document = app.NewProjectDocument(Nothing)
+        Dim uiapp As New UIApplication(app) With {.ActiveUIDocument = New UIDocument(doc)}
+        RevitData.RevitCommandData = New ExternalCommandData(uiapp)
+        Commons.ExtraPath = Path.GetDirectoryName(GetType(TALTANOR).Assembly.Location)  ' as Do_TALTANOR sets it
+        RevitData.RevitType = 2
+        RevitData.IsRevitOneBox = True
+        GlobalClass.SystemType = 3
+        MakeBuzaiForm.ConvertFlags = Enumerable.Repeat(True, [Enum].GetValues(GetType(MakeBuzaiForm.CheckIndex)).Length).ToList()
+        RevitUtilsCommand.ChangeTopFCCs = New List(Of ElementId)
+        RevitData.FoundationLinkList = New Dictionary(Of String, Element)
+        Return doc
+    End Function
+
+    ''' <summary>
+    ''' With every member kind, rebar and the clearing of the model off, Convert_new makes the job's
+    ''' levels (with the ground level below 1FL and the drawing level at 0) and its grids, centred
+    ''' on the origin and 2 m longer at each end, and nothing else; the closing log question is the
+    ''' only message.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertNewCreatesTheLevelsAndGridsOfTheJob()
+        Assert.Equal(DialogResult.OK, ReadJob())
+        Dim doc As Document = NewDocument()
+
+        Assert.True(ConvertSR.Convert_new())
+
+        Assert.Empty(errors)
+        Assert.Single(messages)
+        Dim levels As List(Of Level) = New FilteredElementCollector(doc).OfClass(GetType(Level)).Cast(Of Level)().OrderBy(Function(l) l.Elevation).ThenBy(Function(l) l.Name).ToList()
+        Assert.Equal({RL.Zero, "1FL", RL.USYO, "2FL", "RFL"}, levels.Select(Function(l) l.Name))
+        Assert.Equal({-150.0, 0, 0, 3500, 7000}, levels.Select(Function(l) Math.Round(l.Elevation * 304.8, 6)))
+
+        Dim grids As List(Of Grid) = New FilteredElementCollector(doc).OfClass(GetType(Grid)).Cast(Of Grid)().ToList()
+        Assert.Equal({"X1", "X2", "X3", "Y1", "Y2", "Y3"}, grids.Select(Function(g) g.Name))
+        Dim ends As Func(Of Grid, Double()) = Function(g) {g.Curve.GetEndPoint(0).X, g.Curve.GetEndPoint(0).Y, g.Curve.GetEndPoint(1).X, g.Curve.GetEndPoint(1).Y}.Select(Function(v) Math.Round(v * 304.8, 6)).ToArray()
+        Assert.Equal({-6000.0, -7000, -6000, 7000}, ends(grids(0)))
+        Assert.Equal({6000.0, -7000, 6000, 7000}, ends(grids(2)))
+        Assert.Equal({-8000.0, -5000, 8000, -5000}, ends(grids(3)))
+        Assert.Equal({-8000.0, 5000, 8000, 5000}, ends(grids(5)))
+        Assert.Empty(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).ToElements())
+    End Sub
+
+End Class

@@ -16,8 +16,8 @@ Public Class ConversionTests
     Implements IDisposable
 
     Private ReadOnly folders As New List(Of String)
-    Private ReadOnly messages As New List(Of String)
-    Private ReadOnly errors As New List(Of Exception)
+    Friend ReadOnly messages As New List(Of String)
+    Friend ReadOnly errors As New List(Of Exception)
     Private ReadOnly activated As New HashSet(Of Form)
     Private ReadOnly results As New Dictionary(Of Form, DialogResult)
     Private WithEvents closer As Timer
@@ -96,7 +96,7 @@ Public Class ConversionTests
     ''' A job folder, with the link helper beside the add-in answering the options (line 1 accepts;
     ''' every member kind, rebar and the clearing of the model left off).
     ''' </summary>
-    Private Function NewJob() As String
+    Friend Function NewJob() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "ConversionTests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         folders.Add(folder)
@@ -124,7 +124,7 @@ Public Class ConversionTests
     ''' The grid and level file (layout in SIRCADReadKEI): 2 x 2 spans, two storeys (three levels
     ''' 1FL, 2FL, RFL), the ground 150 below 1FL.
     ''' </summary>
-    Private Shared Sub WriteGridFile(ByVal fileName As String)
+    Friend Shared Sub WriteGridFile(ByVal fileName As String)
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))
             ' Type, Xspan, Yspan, Zkai1 (above ground), Zkai2 (basement), Zkai3 (penthouse), KKAI
@@ -208,7 +208,7 @@ Public Class ConversionTests
     ''' sets RevitData for a structural Revit, and the lists Convert_SircadData clears before
     ''' Convert_new.
     ''' </summary>
-    Private Shared Function NewDocument() As Document
+    Friend Shared Function NewDocument() As Document
         Dim app As New Autodesk.Revit.ApplicationServices.Application()
         Dim doc As Document = app.NewProjectDocument(Nothing)
         Dim uiapp As New UIApplication(app) With {.ActiveUIDocument = New UIDocument(doc)}

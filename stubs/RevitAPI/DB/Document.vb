@@ -241,6 +241,7 @@ Namespace Autodesk.Revit.DB
             Dim fs As New FloorType : fs.Data("FoundationSlab") = True
             fs.SetCompoundStructure(CompoundStructure.CreateSingleLayerCompoundStructure(MaterialFunctionAssignment.Structure, 300 / 304.8, New ElementId(-1)))
             add(fs, "Foundation Slab 300mm", BuiltInCategory.OST_StructuralFoundation)
+            Dim ct As New [Structure].RebarCoverType : ct.Data("CoverDistance") = 1.5 / 12 : add(ct, "Interior (framing, columns)", 0)
             Loading = False
         End Sub
     End Class

@@ -124,6 +124,11 @@ Public Class ConversionTests
     ''' The grid and level file (layout in SIRCADReadKEI): 2 x 2 spans, two storeys (three levels
     ''' 1FL, 2FL, RFL), the ground 150 below 1FL.
     ''' </summary>
+    ''' <summary>Bytes of a fixed-length text field of the job files, padded with spaces.</summary>
+    Friend Shared Function Field(ByVal text As String, ByVal length As Integer) As Byte()
+        Return Encoding.ASCII.GetBytes(text.PadRight(length))
+    End Function
+
     Friend Shared Sub WriteGridFile(ByVal fileName As String)
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))

@@ -13,11 +13,6 @@ Imports Autodesk.Revit.DB
 <Collection("AddinSharedState")>
 Public Class FoundationConversionTests
 
-    ''' <summary>Bytes of a fixed-length text field, padded with spaces.</summary>
-    Private Shared Function Field(ByVal text As String, ByVal length As Integer) As Byte()
-        Return Encoding.ASCII.GetBytes(text.PadRight(length))
-    End Function
-
     ''' <summary>
     ''' One polygon record (layout in SIRCADReadHAI.ReadPolygonArrayNew) of the given member kind,
     ''' grid record, section record 1 and mark F1: the centre line at the job position (6000, 5000)
@@ -29,14 +24,14 @@ Public Class FoundationConversionTests
         w.Write(lineId)
         w.Write(1S)                      ' SolidNum
         w.Write(0)                       ' SakuzuFlag
-        w.Write(Field("", 10))           ' HaiFile
+        w.Write(ConversionTests.Field("", 10))           ' HaiFile
         w.Write(haiRec)
         w.Write(0)                       ' Det3DRec
-        w.Write(Field("", 10))           ' StaFile
+        w.Write(ConversionTests.Field("", 10))           ' StaFile
         w.Write(1)                       ' StaRec
         w.Write(0.0)                     ' Buzai1
         w.Write(0S)                      ' FgoID
-        w.Write(Field("F1", 20))         ' FgoName
+        w.Write(ConversionTests.Field("F1", 20))         ' FgoName
         w.Write(0.0)                     ' Buzai2
         For Each v As Double In {6000.0, 5000, bottom, 6000, 5000, top}
             w.Write(v)                   ' SinS, SinE
@@ -76,13 +71,13 @@ Public Class FoundationConversionTests
     Private Shared Sub WriteFootingSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
         File.WriteAllText(pointFile, "1" & vbCrLf & """F1""" & vbCrLf & "1" & vbCrLf)
         Dim data(127) As Byte
-        Field("F1", 5).CopyTo(data, 0)                      ' Dummy
+        ConversionTests.Field("F1", 5).CopyTo(data, 0)                      ' Dummy
         BitConverter.GetBytes(1S).CopyTo(data, 5)           ' Type
         BitConverter.GetBytes(2000.0F).CopyTo(data, 19)     ' BB1
         BitConverter.GetBytes(2000.0F).CopyTo(data, 23)     ' BB2
         BitConverter.GetBytes(1500.0F).CopyTo(data, 27)     ' FH1
         BitConverter.GetBytes(1500.0F).CopyTo(data, 31)     ' FH2
-        Field("", 128 - 45).CopyTo(data, 45)                ' bar names, KSOU, DXY, KUIT, Space: blank
+        ConversionTests.Field("", 128 - 45).CopyTo(data, 45)                ' bar names, KSOU, DXY, KUIT, Space: blank
         For Each at As Integer In {43, 48, 53, 58, 63, 68}
             BitConverter.GetBytes(0S).CopyTo(data, at)      ' bar counts
         Next

@@ -13,11 +13,6 @@ Imports Autodesk.Revit.DB
 <Collection("AddinSharedState")>
 Public Class MemberConversionTests
 
-    ''' <summary>Bytes of a fixed-length text field, padded with spaces.</summary>
-    Private Shared Function Field(ByVal text As String, ByVal length As Integer) As Byte()
-        Return Encoding.ASCII.GetBytes(text.PadRight(length))
-    End Function
-
 #Region "Job files"
     ''' <summary>
     ''' The polygon file (layout in SIRCADReadHAI.ReadPolygonArrayNew): 32 header bytes, the count,
@@ -44,14 +39,14 @@ Public Class MemberConversionTests
                    w.Write(lineId)
                    w.Write(1S)                      ' SolidNum
                    w.Write(0)                       ' SakuzuFlag
-                   w.Write(Field(haiFile, 10))
+                   w.Write(ConversionTests.Field(haiFile, 10))
                    w.Write(haiRec)
                    w.Write(0)                       ' Det3DRec
-                   w.Write(Field(staFile, 10))
+                   w.Write(ConversionTests.Field(staFile, 10))
                    w.Write(staRec)
                    w.Write(0.0)                     ' Buzai1
                    w.Write(0S)                      ' FgoID
-                   w.Write(Field(mark, 20))         ' FgoName
+                   w.Write(ConversionTests.Field(mark, 20))         ' FgoName
                    w.Write(0.0)                     ' Buzai2
                    For Each v As Double In from.Concat([to])
                        w.Write(v)                   ' SinS, SinE
@@ -99,7 +94,7 @@ Public Class MemberConversionTests
     Private Shared Sub WriteColumnMemberFile(ByVal fileName As String, ByVal ParamArray haiRecs As Integer())
         Dim data(3 * 3 * 3 * 96 - 1) As Byte    ' grid points 3 x 3, storeys 0 to 2
         For Each haiRec As Integer In haiRecs
-            Field("C1", 32).CopyTo(data, (haiRec - 1) * 96)
+            ConversionTests.Field("C1", 32).CopyTo(data, (haiRec - 1) * 96)
         Next
         File.WriteAllBytes(fileName, data)
     End Sub
@@ -111,8 +106,8 @@ Public Class MemberConversionTests
     Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
         File.WriteAllText(pointFile, "1" & vbCrLf & """C1""" & vbCrLf & "1,1" & vbCrLf)
         Dim data(255) As Byte
-        Field("C1", 7).CopyTo(data, 0)          ' FUGO
-        Field("", 1).CopyTo(data, 7)            ' KEIJYO: not the circle
+        ConversionTests.Field("C1", 7).CopyTo(data, 0)          ' FUGO
+        ConversionTests.Field("", 1).CopyTo(data, 7)            ' KEIJYO: not the circle
         BitConverter.GetBytes(500.0F).CopyTo(data, 8)   ' Dx
         BitConverter.GetBytes(500.0F).CopyTo(data, 12)  ' Dy
         File.WriteAllBytes(sectionFile, data)
@@ -126,7 +121,7 @@ Public Class MemberConversionTests
     Private Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer)
         Dim data(4 * 24 * 128 - 1) As Byte
         Dim at As Integer = (haiRec - 1) * 128
-        Field("G1", 32).CopyTo(data, at)        ' FUGO, then YORIT, YORIS, LSUIHEI, RSUIHEI, Level, STLCR
+        ConversionTests.Field("G1", 32).CopyTo(data, at)        ' FUGO, then YORIT, YORIS, LSUIHEI, RSUIHEI, Level, STLCR
         BitConverter.GetBytes(1S).CopyTo(data, at + 50)     ' STX
         BitConverter.GetBytes(2S).CopyTo(data, at + 52)     ' STY (ENLCR between)
         BitConverter.GetBytes(2S).CopyTo(data, at + 55)     ' ENX
@@ -142,8 +137,8 @@ Public Class MemberConversionTests
     Private Shared Sub WriteGirderSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
         File.WriteAllText(pointFile, "1" & vbCrLf & """G1""" & vbCrLf & "1,1,1" & vbCrLf)
         Dim data(255) As Byte
-        Field("G1", 9).CopyTo(data, 0)          ' FUGO
-        Field("", 1).CopyTo(data, 9)            ' Type
+        ConversionTests.Field("G1", 9).CopyTo(data, 0)          ' FUGO
+        ConversionTests.Field("", 1).CopyTo(data, 9)            ' Type
         For k As Integer = 0 To 2               ' LBB LDD, CBB CDD, RBB RDD
             BitConverter.GetBytes(300.0F).CopyTo(data, 10 + 8 * k)
             BitConverter.GetBytes(700.0F).CopyTo(data, 14 + 8 * k)

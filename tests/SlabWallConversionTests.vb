@@ -15,11 +15,6 @@ Imports Autodesk.Revit.DB
 <Collection("AddinSharedState")>
 Public Class SlabWallConversionTests
 
-    ''' <summary>Bytes of a fixed-length text field, padded with spaces.</summary>
-    Private Shared Function Field(ByVal text As String, ByVal length As Integer) As Byte()
-        Return Encoding.ASCII.GetBytes(text.PadRight(length))
-    End Function
-
 #Region "Job files"
     ''' <summary>
     ''' The polygon file with one slab (LineID 2502): the floor member file code and record 57
@@ -64,14 +59,14 @@ Public Class SlabWallConversionTests
             w.Write(lineId)                         ' LineID
             w.Write(1S)                             ' SolidNum
             w.Write(0)                              ' SakuzuFlag
-            w.Write(Field(EncodedStringTable.DecodeText308(), 10))
+            w.Write(ConversionTests.Field(EncodedStringTable.DecodeText308(), 10))
             w.Write(haiRec)
             w.Write(0)                              ' Det3DRec
-            w.Write(Field(staFile, 10))
+            w.Write(ConversionTests.Field(staFile, 10))
             w.Write(1)                              ' StaRec
             w.Write(0.0)                            ' Buzai1
             w.Write(0S)                             ' FgoID
-            w.Write(Field(mark, 20))                ' FgoName
+            w.Write(ConversionTests.Field(mark, 20))                ' FgoName
             w.Write(0.0)                            ' Buzai2
             For Each v As Double In centre
                 w.Write(v)                          ' SinS, SinE
@@ -96,7 +91,7 @@ Public Class SlabWallConversionTests
     Private Shared Sub WriteFloorMemberFile(ByVal record As Integer, ByVal mark As String, ByVal stx As Short, ByVal sty As Short, ByVal enx As Short, ByVal eny As Short)
         Dim data(5 * 5 * 4 * 64 - 1) As Byte
         Dim at As Integer = (record - 1) * 64
-        Field(mark, 32).CopyTo(data, at)
+        ConversionTests.Field(mark, 32).CopyTo(data, at)
         For Each v As Short In {stx, sty, enx, eny}
             BitConverter.GetBytes(v).CopyTo(data, at + 32)
             at += 2
@@ -111,7 +106,7 @@ Public Class SlabWallConversionTests
     Private Shared Sub WriteSlabSectionFiles(ByVal thickness As Single)
         File.WriteAllText(DataIO.ReadIn(EncodedStringTable.SlbPointKey()), "1" & vbCrLf & """S1""" & vbCrLf & "1" & vbCrLf)
         Dim data(255) As Byte
-        Field("S1", 7).CopyTo(data, 0)                      ' FUGO1, FUGO2, FUGO3
+        ConversionTests.Field("S1", 7).CopyTo(data, 0)                      ' FUGO1, FUGO2, FUGO3
         BitConverter.GetBytes(thickness).CopyTo(data, 7)    ' ATU
         File.WriteAllBytes(DataIO.ReadIn(EncodedStringTable.SlbStaKey()), data)
     End Sub
@@ -123,7 +118,7 @@ Public Class SlabWallConversionTests
     Private Shared Sub WriteWallSectionFiles()
         File.WriteAllText(DataIO.ReadIn(EncodedStringTable.WwPointKey()), "1" & vbCrLf & """W1""" & vbCrLf & "1" & vbCrLf)
         Dim data(127) As Byte
-        Field("W1", 7).CopyTo(data, 0)                      ' FUGO
+        ConversionTests.Field("W1", 7).CopyTo(data, 0)                      ' FUGO
         BitConverter.GetBytes(200.0F).CopyTo(data, 7)       ' ATU
         File.WriteAllBytes(DataIO.ReadIn(EncodedStringTable.WwStaKey()), data)
     End Sub

@@ -150,12 +150,77 @@ Public Class ConversionTests
         End Using
     End Sub
 
-    ''' <summary>The polygon file ReadPoly reads after the link helper: 32 header bytes and no polygon.</summary>
-    Private Shared Sub WriteEmptyPolygonFile(ByVal fileName As String)
+    ''' <summary>
+    ''' The polygon file (layout in SIRCADReadHAI.ReadPolygonArrayNew): 32 header bytes, the count,
+    ''' then the records written by the given writers.
+    ''' </summary>
+    Friend Shared Sub WritePolygonFile(ByVal fileName As String, ByVal ParamArray polygons As Action(Of BinaryWriter)())
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(New Byte(31) {})
-            w.Write(0)
+            w.Write(polygons.Length)
+            For Each polygon As Action(Of BinaryWriter) In polygons
+                polygon(w)
+            Next
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' One polygon record: the member kind (LineID), the member file code and record number, the
+    ''' section file code and record number, the mark, the centre line (from, to) and solid 1 as
+    ''' eight corners (four at the start, four at the end; solid 0 empty), then the five covers.
+    ''' </summary>
+    Friend Shared Function Polygon(ByVal lineId As Short, ByVal haiFile As String, ByVal haiRec As Integer, ByVal staFile As String, ByVal staRec As Integer,
+                                    ByVal mark As String, ByVal from As Double(), ByVal [to] As Double(), ByVal corners As List(Of Double())) As Action(Of BinaryWriter)
+        Return Sub(w As BinaryWriter)
+                   w.Write(lineId)
+                   w.Write(1S)                      ' SolidNum
+                   w.Write(0)                       ' SakuzuFlag
+                   w.Write(Field(haiFile, 10))
+                   w.Write(haiRec)
+                   w.Write(0)                       ' Det3DRec
+                   w.Write(Field(staFile, 10))
+                   w.Write(staRec)
+                   w.Write(0.0)                     ' Buzai1
+                   w.Write(0S)                      ' FgoID
+                   w.Write(Field(mark, 20))         ' FgoName
+                   w.Write(0.0)                     ' Buzai2
+                   For Each v As Double In from.Concat([to])
+                       w.Write(v)                   ' SinS, SinE
+                   Next
+                   w.Write(0S) : w.Write(0.0) : w.Write(0S)     ' solid 0: no points
+                   w.Write(8S) : w.Write(0.0) : w.Write(0S)     ' solid 1: points 0 to 8
+                   w.Write(New Byte(23) {})                     ' point 0 (not used)
+                   For Each c As Double() In corners
+                       w.Write(c(0)) : w.Write(c(1)) : w.Write(c(2))
+                   Next
+                   For k As Integer = 1 To 5
+                       w.Write(40)                  ' kabU, kabD, kabL, kabR, kabM
+                   Next
+               End Sub
+    End Function
+
+    ''' <summary>
+    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line and the
+    ''' given lines set to 1) through the link helper, the grid file, the polygons, the member and
+    ''' section files written by <paramref name="writeFiles"/>, then ReadDataForm.
+    ''' </summary>
+    Friend Sub ReadJob(ByVal optionLines As Integer(), ByVal writeFiles As Action, ByVal ParamArray polygons As Action(Of BinaryWriter)())
+        NewJob()
+        Dim values(57) As Double
+        values(0) = 1
+        For Each line As Integer In optionLines
+            values(line - 1) = 1
+        Next
+        File.WriteAllText(DoSIRCAD.tempFolder & "answers.txt", "options=" & String.Join(",", values))
+        Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
+        WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
+        WritePolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY), polygons)
+        writeFiles()
+        SIRCADdata.Init()
+        Using form As New ReadDataForm()
+            Assert.Equal(DialogResult.OK, form.ShowDialog())
+        End Using
+        Assert.Equal(polygons.Length, SIRCADdata.Polygon3DArrayNewNum)
     End Sub
 
     ''' <summary>
@@ -166,7 +231,7 @@ Public Class ConversionTests
         NewJob()
         Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
         WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
-        If withPolygons Then WriteEmptyPolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
+        If withPolygons Then WritePolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
         SIRCADdata.Init()
         Using form As New ReadDataForm()
             Return form.ShowDialog()

@@ -14,54 +14,18 @@ Imports Autodesk.Revit.DB
 Public Class FoundationConversionTests
 
     ''' <summary>
-    ''' One polygon record (layout in SIRCADReadHAI.ReadPolygonArrayNew) of the given member kind,
-    ''' grid record, section record 1 and mark F1: the centre line at the job position (6000, 5000)
-    ''' and solid 1 as eight corners around it, half the width <paramref name="half"/> (0: all on
-    ''' the centre line), four at Z <paramref name="bottom"/>, four at Z <paramref name="top"/>.
+    ''' A polygon record of the given member kind and grid record, section record 1 and mark F1:
+    ''' the centre line at the job position (6000, 5000) and solid 1 as eight corners around it,
+    ''' half the width <paramref name="half"/> (0: all on the centre line), four at Z
+    ''' <paramref name="bottom"/>, four at Z <paramref name="top"/>.
     ''' </summary>
-    Private Shared Sub WritePolygon(ByVal w As BinaryWriter, ByVal lineId As Short, ByVal haiRec As Integer,
-                                    ByVal half As Double, ByVal bottom As Double, ByVal top As Double)
-        w.Write(lineId)
-        w.Write(1S)                      ' SolidNum
-        w.Write(0)                       ' SakuzuFlag
-        w.Write(ConversionTests.Field("", 10))           ' HaiFile
-        w.Write(haiRec)
-        w.Write(0)                       ' Det3DRec
-        w.Write(ConversionTests.Field("", 10))           ' StaFile
-        w.Write(1)                       ' StaRec
-        w.Write(0.0)                     ' Buzai1
-        w.Write(0S)                      ' FgoID
-        w.Write(ConversionTests.Field("F1", 20))         ' FgoName
-        w.Write(0.0)                     ' Buzai2
-        For Each v As Double In {6000.0, 5000, bottom, 6000, 5000, top}
-            w.Write(v)                   ' SinS, SinE
-        Next
-        w.Write(0S) : w.Write(0.0) : w.Write(0S)     ' solid 0: no points
-        w.Write(8S) : w.Write(0.0) : w.Write(0S)     ' solid 1: points 0 to 8
-        w.Write(New Byte(23) {})                     ' point 0 (not used)
+    Private Shared Function FoundationPolygon(ByVal lineId As Short, ByVal haiRec As Integer, ByVal half As Double, ByVal bottom As Double, ByVal top As Double) As Action(Of BinaryWriter)
+        Dim corners As New List(Of Double())
         For Each z As Double In {bottom, top}
-            For Each c As Double() In {New Double() {6000 - half, 5000 - half}, New Double() {6000 + half, 5000 - half}, New Double() {6000 + half, 5000 + half}, New Double() {6000 - half, 5000 + half}}
-                w.Write(c(0)) : w.Write(c(1)) : w.Write(z)
-            Next
+            corners.AddRange({New Double() {6000 - half, 5000 - half, z}, New Double() {6000 + half, 5000 - half, z}, New Double() {6000 + half, 5000 + half, z}, New Double() {6000 - half, 5000 + half, z}})
         Next
-        For k As Integer = 1 To 5
-            w.Write(40)                  ' kabU, kabD, kabL, kabR, kabM
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' The polygon file: 32 header bytes, the count, then the footing (LineID 2002) of the given
-    ''' grid record, a 2000 x 2000 box from Z -1500 to 0, and with <paramref name="pile"/> a pile
-    ''' (LineID 2005) of the same grid record right after it, from Z -1500 down to -11500.
-    ''' </summary>
-    Private Shared Sub WriteFootingPolygonFile(ByVal fileName As String, ByVal haiRec As Integer, ByVal pile As Boolean)
-        Using w As New BinaryWriter(File.Create(fileName))
-            w.Write(New Byte(31) {})
-            w.Write(If(pile, 2, 1))
-            WritePolygon(w, 2002S, haiRec, 1000, -1500, 0)
-            If pile Then WritePolygon(w, 2005S, haiRec, 0, -1500, -11500)
-        End Using
-    End Sub
+        Return ConversionTests.Polygon(lineId, "", haiRec, "", 1, "F1", {6000, 5000, bottom}, {6000, 5000, top}, corners)
+    End Function
 
     ''' <summary>
     ''' The footing point file (count, marks, one section record per mark) and the footing section
@@ -91,28 +55,15 @@ Public Class FoundationConversionTests
     End Sub
 
     ''' <summary>
-    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line and the
-    ''' given lines set to 1) through the link helper, the grid file, the footing (at grid point
-    ''' X2/Y2, storey 1: record (3 x 3) x 1 + 3 x 1 + 2 of ScadTool.AIndToriz) with or without its
-    ''' pile, the footing section files, then ReadDataForm.
+    ''' The job with the given options, the footing section files and the footing (LineID 2002) at
+    ''' grid point X2/Y2, storey 1 (record (3 x 3) x 1 + 3 x 1 + 2 of ScadTool.AIndToriz), a
+    ''' 2000 x 2000 box from Z -1500 to 0, and with <paramref name="pile"/> a pile (LineID 2005) of
+    ''' the same grid record right after it, from Z -1500 down to -11500.
     ''' </summary>
     Private Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal pile As Boolean)
-        job.NewJob()
-        Dim values(57) As Double
-        values(0) = 1
-        For Each line As Integer In optionLines
-            values(line - 1) = 1
-        Next
-        File.WriteAllText(DoSIRCAD.tempFolder & "answers.txt", "options=" & String.Join(",", values))
-        Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
-        ConversionTests.WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
-        WriteFootingPolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY), 14, pile)
-        WriteFootingSectionFiles(DataIO.ReadIn(EncodedStringTable.FfPointKey()), DataIO.ReadIn(EncodedStringTable.FfStaKey()))
-        SIRCADdata.Init()
-        Using form As New ReadDataForm()
-            Assert.Equal(DialogResult.OK, form.ShowDialog())
-        End Using
-        Assert.Equal(If(pile, 2, 1), SIRCADdata.Polygon3DArrayNewNum)
+        Dim polygons As New List(Of Action(Of BinaryWriter)) From {FoundationPolygon(2002S, 14, 1000, -1500, 0)}
+        If pile Then polygons.Add(FoundationPolygon(2005S, 14, 0, -1500, -11500))
+        job.ReadJob(optionLines, Sub() WriteFootingSectionFiles(DataIO.ReadIn(EncodedStringTable.FfPointKey()), DataIO.ReadIn(EncodedStringTable.FfStaKey())), polygons.ToArray())
         Assert.Equal({1.0, 2000, 1500}, {SIRCADdata.FFsta(1).Type, SIRCADdata.FFsta(1).BB1, SIRCADdata.FFsta(1).FH1})
     End Sub
 

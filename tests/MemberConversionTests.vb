@@ -15,55 +15,6 @@ Public Class MemberConversionTests
 
 #Region "Job files"
     ''' <summary>
-    ''' The polygon file (layout in SIRCADReadHAI.ReadPolygonArrayNew): 32 header bytes, the count,
-    ''' then the records written by the given writers.
-    ''' </summary>
-    Private Shared Sub WritePolygonFile(ByVal fileName As String, ByVal ParamArray polygons As Action(Of BinaryWriter)())
-        Using w As New BinaryWriter(File.Create(fileName))
-            w.Write(New Byte(31) {})
-            w.Write(polygons.Length)
-            For Each polygon As Action(Of BinaryWriter) In polygons
-                polygon(w)
-            Next
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' One polygon record: the member kind (LineID), the member file code and record number, the
-    ''' section file code and record number, the mark, the centre line (from, to) and solid 1 as
-    ''' eight corners (four at the start, four at the end; solid 0 empty), then the five covers.
-    ''' </summary>
-    Private Shared Function Polygon(ByVal lineId As Short, ByVal haiFile As String, ByVal haiRec As Integer, ByVal staFile As String, ByVal staRec As Integer,
-                                    ByVal mark As String, ByVal from As Double(), ByVal [to] As Double(), ByVal corners As List(Of Double())) As Action(Of BinaryWriter)
-        Return Sub(w As BinaryWriter)
-                   w.Write(lineId)
-                   w.Write(1S)                      ' SolidNum
-                   w.Write(0)                       ' SakuzuFlag
-                   w.Write(ConversionTests.Field(haiFile, 10))
-                   w.Write(haiRec)
-                   w.Write(0)                       ' Det3DRec
-                   w.Write(ConversionTests.Field(staFile, 10))
-                   w.Write(staRec)
-                   w.Write(0.0)                     ' Buzai1
-                   w.Write(0S)                      ' FgoID
-                   w.Write(ConversionTests.Field(mark, 20))         ' FgoName
-                   w.Write(0.0)                     ' Buzai2
-                   For Each v As Double In from.Concat([to])
-                       w.Write(v)                   ' SinS, SinE
-                   Next
-                   w.Write(0S) : w.Write(0.0) : w.Write(0S)     ' solid 0: no points
-                   w.Write(8S) : w.Write(0.0) : w.Write(0S)     ' solid 1: points 0 to 8
-                   w.Write(New Byte(23) {})                     ' point 0 (not used)
-                   For Each c As Double() In corners
-                       w.Write(c(0)) : w.Write(c(1)) : w.Write(c(2))
-                   Next
-                   For k As Integer = 1 To 5
-                       w.Write(40)                  ' kabU, kabD, kabL, kabR, kabM
-                   Next
-               End Sub
-    End Function
-
-    ''' <summary>
     ''' An RC column (LineID 2102, the RC member file): section record 1, mark C1, 500 x 500
     ''' around the job position (x, y), from Z 0 to 3500 (storey 1FL-2FL).
     ''' </summary>
@@ -72,7 +23,7 @@ Public Class MemberConversionTests
         For Each z As Double In {0, 3500}
             corners.AddRange({New Double() {x - 250, y - 250, z}, New Double() {x + 250, y - 250, z}, New Double() {x + 250, y + 250, z}, New Double() {x - 250, y + 250, z}})
         Next
-        Return Polygon(2102S, EncodedStringTable.buh(), haiRec, "", 1, "C1", {x, y, 0}, {x, y, 3500}, corners)
+        Return ConversionTests.Polygon(2102S, EncodedStringTable.buh(), haiRec, "", 1, "C1", {x, y, 0}, {x, y, 3500}, corners)
     End Function
 
     ''' <summary>
@@ -84,7 +35,7 @@ Public Class MemberConversionTests
         For Each x As Double In {0, 6000}
             corners.AddRange({New Double() {x, 4850, 2800}, New Double() {x, 5150, 2800}, New Double() {x, 5150, 3500}, New Double() {x, 4850, 3500}})
         Next
-        Return Polygon(2203S, EncodedStringTable.Decode18418_12(), haiRec, EncodedStringTable.Decode28504_12(), 1, "G1", {0, 5000, 3500}, {6000, 5000, 3500}, corners)
+        Return ConversionTests.Polygon(2203S, EncodedStringTable.Decode18418_12(), haiRec, EncodedStringTable.Decode28504_12(), 1, "G1", {0, 5000, 3500}, {6000, 5000, 3500}, corners)
     End Function
 
     ''' <summary>
@@ -146,30 +97,6 @@ Public Class MemberConversionTests
         File.WriteAllBytes(sectionFile, data)
     End Sub
 
-    ''' <summary>
-    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line and the
-    ''' given lines set to 1) through the link helper, the grid file, the polygons, the member and
-    ''' section files written by <paramref name="writeFiles"/>, then ReadDataForm.
-    ''' </summary>
-    Private Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal writeFiles As Action, ByVal ParamArray polygons As Action(Of BinaryWriter)())
-        job.NewJob()
-        Dim values(57) As Double
-        values(0) = 1
-        For Each line As Integer In optionLines
-            values(line - 1) = 1
-        Next
-        File.WriteAllText(DoSIRCAD.tempFolder & "answers.txt", "options=" & String.Join(",", values))
-        Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
-        ConversionTests.WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
-        WritePolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY), polygons)
-        writeFiles()
-        SIRCADdata.Init()
-        Using form As New ReadDataForm()
-            Assert.Equal(DialogResult.OK, form.ShowDialog())
-        End Using
-        Assert.Equal(polygons.Length, SIRCADdata.Polygon3DArrayNewNum)
-    End Sub
-
     ''' <summary>The level an element parameter points at.</summary>
     Private Shared Function LevelName(ByVal doc As Document, ByVal e As Element, ByVal p As BuiltInParameter) As String
         Return DirectCast(doc.GetElement(e.Parameter(p).AsElementId()), Level).Name
@@ -185,7 +112,7 @@ Public Class MemberConversionTests
     Public Sub ConvertNewCreatesAnRCColumnAtItsGridPoint()
         Using job As New ConversionTests()
             ' Record of grid point X2/Y2 at storey 1 (ScadTool.AIndToriz): (3 x 3) x 1 + 3 x 1 + 2.
-            ReadJob(job, {12}, Sub()
+            job.ReadJob({12}, Sub()
                                    WriteColumnMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt19552Len16()), 14)
                                    WriteColumnSectionFiles(DataIO.ReadIn(EncodedStringTable.RcPointKey0()), DataIO.ReadIn(EncodedStringTable.RcStaKey0()))
                                End Sub, ColumnPolygon(14, 6000, 5000))
@@ -218,7 +145,7 @@ Public Class MemberConversionTests
     Public Sub ConvertNewCreatesAnRCGirderBetweenTwoColumns()
         Using job As New ConversionTests()
             ' Girder record of span X1-X2 on grid line Y2, level 2 (ScadTool.GhiRec): 24 x 2 + 1 + 4 x 1 + 1.
-            ReadJob(job, {12, 16}, Sub()
+            job.ReadJob({12, 16}, Sub()
                                        WriteColumnMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt19552Len16()), 13, 14)
                                        WriteColumnSectionFiles(DataIO.ReadIn(EncodedStringTable.RcPointKey0()), DataIO.ReadIn(EncodedStringTable.RcStaKey0()))
                                        WriteGirderMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt18652Len16()), 54)

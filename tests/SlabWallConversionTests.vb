@@ -17,26 +17,26 @@ Public Class SlabWallConversionTests
 
 #Region "Job files"
     ''' <summary>
-    ''' The polygon file with one slab (LineID 2502): the floor member file code and record 57
+    ''' The slab (LineID 2502): the floor member file code and record 57
     ''' (grid node X1/Y1 on level 2, ScadTool.IndNode), the slab section file code and record 1,
     ''' mark S1, one solid of eight points: the corners X1/Y1, X2/Y1, X2/Y2, X1/Y2 (6000 x 5000)
     ''' at Z 3350, then the same at Z 3500 (2FL).
     ''' </summary>
-    Private Shared Sub WriteSlabPolygonFile(ByVal fileName As String)
+    Private Shared Function SlabPolygon() As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each z As Double In {3350, 3500}
             corners.AddRange({New Double() {0, 0, z}, New Double() {6000, 0, z}, New Double() {6000, 5000, z}, New Double() {0, 5000, z}})
         Next
-        WritePolygonFile(fileName, 2502S, 57, EncodedStringTable.SlabStaFileKey(), "S1", {0, 2500, 3500, 6000, 2500, 3500}, corners)
-    End Sub
+        Return FloorPolygon(2502S, 57, EncodedStringTable.SlabStaFileKey(), "S1", {0, 2500, 3500}, {6000, 2500, 3500}, corners)
+    End Function
 
     ''' <summary>
-    ''' The polygon file with one wall (LineID 2403): the floor member file code and record 37 (grid
+    ''' The wall (LineID 2403): the floor member file code and record 37 (grid
     ''' node X1/Y2 on level 1), the wall section file code and record 1, mark W1, 200 thick along
     ''' grid line Y2 from X1 to X2, Z 0 to 3500. CreateWallElements takes the midpoints of corners
     ''' 1-2 and 5-6 (the base, start to end) and 8-7 and 4-3 (the top, end to start).
     ''' </summary>
-    Private Shared Sub WriteWallPolygonFile(ByVal fileName As String)
+    Private Shared Function WallPolygon() As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each z As Double In {0, 3500}
             corners.AddRange({New Double() {0, 4900, z}, New Double() {0, 5100, z}})
@@ -45,43 +45,13 @@ Public Class SlabWallConversionTests
             corners.AddRange({New Double() {6000, 4900, z}, New Double() {6000, 5100, z}})
         Next
         ' Corners 3-4 and 7-8 are the tops.
-        WritePolygonFile(fileName, 2403S, 37, EncodedStringTable.DecodeText309(), "W1", {0, 5000, 0, 6000, 5000, 0}, corners)
-    End Sub
+        Return FloorPolygon(2403S, 37, EncodedStringTable.DecodeText309(), "W1", {0, 5000, 0}, {6000, 5000, 0}, corners)
+    End Function
 
-    ''' <summary>
-    ''' The polygon file (layout in SIRCADReadHAI.ReadPolygonArrayNew): 32 header bytes, the count,
-    ''' then one polygon on the floor member file with one solid of eight points.
-    ''' </summary>
-    Private Shared Sub WritePolygonFile(ByVal fileName As String, ByVal lineId As Short, ByVal haiRec As Integer, ByVal staFile As String, ByVal mark As String, ByVal centre As Double(), ByVal corners As List(Of Double()))
-        Using w As New BinaryWriter(File.Create(fileName))
-            w.Write(New Byte(31) {})
-            w.Write(1)
-            w.Write(lineId)                         ' LineID
-            w.Write(1S)                             ' SolidNum
-            w.Write(0)                              ' SakuzuFlag
-            w.Write(ConversionTests.Field(EncodedStringTable.DecodeText308(), 10))
-            w.Write(haiRec)
-            w.Write(0)                              ' Det3DRec
-            w.Write(ConversionTests.Field(staFile, 10))
-            w.Write(1)                              ' StaRec
-            w.Write(0.0)                            ' Buzai1
-            w.Write(0S)                             ' FgoID
-            w.Write(ConversionTests.Field(mark, 20))                ' FgoName
-            w.Write(0.0)                            ' Buzai2
-            For Each v As Double In centre
-                w.Write(v)                          ' SinS, SinE
-            Next
-            w.Write(0S) : w.Write(0.0) : w.Write(0S)    ' solid 0: no points
-            w.Write(8S) : w.Write(0.0) : w.Write(0S)    ' solid 1: points 0 to 8
-            w.Write(New Byte(23) {})                    ' point 0 (not used)
-            For Each c As Double() In corners
-                w.Write(c(0)) : w.Write(c(1)) : w.Write(c(2))
-            Next
-            For k As Integer = 1 To 5
-                w.Write(40)                         ' kabU, kabD, kabL, kabR, kabM
-            Next
-        End Using
-    End Sub
+    ''' <summary>A polygon on the floor member file, section record 1, one solid of eight points.</summary>
+    Private Shared Function FloorPolygon(ByVal lineId As Short, ByVal haiRec As Integer, ByVal staFile As String, ByVal mark As String, ByVal from As Double(), ByVal [to] As Double(), ByVal corners As List(Of Double())) As Action(Of BinaryWriter)
+        Return ConversionTests.Polygon(lineId, EncodedStringTable.DecodeText308(), haiRec, staFile, 1, mark, from, [to], corners)
+    End Function
 
     ''' <summary>
     ''' The floor member file (layout in SIRCADReadHAI.Access3YUKAhai): one 64-byte record per grid
@@ -123,34 +93,12 @@ Public Class SlabWallConversionTests
         File.WriteAllBytes(DataIO.ReadIn(EncodedStringTable.WwStaKey()), data)
     End Sub
 
-    ''' <summary>
-    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line and the given
-    ''' member line set to 1) through the link helper, the grid file, the files written by
-    ''' <paramref name="writeFiles"/>, then ReadDataForm.
-    ''' </summary>
-    Private Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLine As Integer, ByVal writeFiles As Action)
-        job.NewJob()
-        Dim values(57) As Double
-        values(0) = 1
-        values(optionLine - 1) = 1
-        File.WriteAllText(DoSIRCAD.tempFolder & "answers.txt", "options=" & String.Join(",", values))
-        Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
-        ConversionTests.WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
-        writeFiles()
-        SIRCADdata.Init()
-        Using form As New ReadDataForm()
-            Assert.Equal(DialogResult.OK, form.ShowDialog())
-        End Using
-        Assert.Equal(1, SIRCADdata.Polygon3DArrayNewNum)
-    End Sub
-
     ''' <summary>The job with the slab option (line 20) and the slab of the given thickness.</summary>
     Private Shared Sub ReadSlabJob(ByVal job As ConversionTests, ByVal thickness As Single)
-        ReadJob(job, 20, Sub()
-                             WriteSlabPolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
-                             WriteFloorMemberFile(57, "S1", 1, 1, 2, 2)
-                             WriteSlabSectionFiles(thickness)
-                         End Sub)
+        job.ReadJob({20}, Sub()
+                              WriteFloorMemberFile(57, "S1", 1, 1, 2, 2)
+                              WriteSlabSectionFiles(thickness)
+                          End Sub, SlabPolygon())
         Assert.True(ConvertSIRCADSettingData.SLhaiFlag)
         Dim node As ScadHAIStructure.YUKAxHAITI = SIRCADdata.YUKAhai(1, 1, 2)
         Assert.Equal({"S1", "1", "1", "2", "2"}, {node.FUGO, CStr(node.STX), CStr(node.STY), CStr(node.ENX), CStr(node.ENY)})
@@ -228,11 +176,10 @@ Public Class SlabWallConversionTests
     <Fact>
     Public Sub ConvertNewCreatesAnRCWallBetweenItsLevels()
         Using job As New ConversionTests()
-            ReadJob(job, 23, Sub()
-                                 WriteWallPolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
-                                 WriteFloorMemberFile(37, "W1", 1, 2, 2, 2)
-                                 WriteWallSectionFiles()
-                             End Sub)
+            job.ReadJob({23}, Sub()
+                                  WriteFloorMemberFile(37, "W1", 1, 2, 2, 2)
+                                  WriteWallSectionFiles()
+                              End Sub, WallPolygon())
             Assert.True(ConvertSIRCADSettingData.WWhaiFlag)
             Assert.Equal(200.0, SIRCADdata.WWWsta(1).ATU)
             Dim doc As Document = ConversionTests.NewDocument()

@@ -45,10 +45,7 @@ Public Class ImportAndLogTests
         Directory.CreateDirectory(jobPath)
         SIRCADdata.JobDataPath = jobPath & EncodedStringTable.DecodeAt1072Len2()
         ConversionTests.WriteGridFile(DataIO.ReadIn(EncodedStringTable.KeiSpanKey()))
-        Using w As New BinaryWriter(File.Create(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY)))
-            w.Write(New Byte(31) {})
-            w.Write(0)
-        End Using
+        ConversionTests.WritePolygonFile(DataIO.ReadIn(ConstantEntity.COLLECTION_POLY))
 
         Dim values(57) As Double
         values(0) = 1
@@ -71,14 +68,18 @@ Public Class ImportAndLogTests
     End Function
 
     ''' <summary>
-    ''' Import action 1: the importer answers the converted job folder, and the same conversion makes
-    ''' the job's levels and grids; the closing log question is the only message.
+    ''' Menu import actions (DoSIRCAD.ShowMenuForm hands 1 to 6 and 22 to DoOption.Do_Option, which
+    ''' differ only in the importer's prefix, and action 5 first copies the settings templates into
+    ''' the fresh work folder): the importer answers the converted job folder, and the same
+    ''' conversion makes the job's levels and grids; the closing log question is the only message.
     ''' </summary>
-    <Fact>
-    Public Sub DoOptionImportsTheJobAndConvertsIt()
-        Dim jobPath As String = NewImportJob("import={job}")
+    <Theory>
+    <InlineData(1)>
+    <InlineData(5)>
+    Public Sub MenuImportActionImportsTheJobAndConvertsIt(ByVal action As Integer)
+        Dim jobPath As String = NewImportJob("menu=" & action & vbLf & "import={job}")
 
-        Assert.True(DoOption.Do_Option(GetType(TALTANOR).Assembly.Location, 1))
+        Assert.True(DoSIRCAD.ShowMenuForm())
 
         Assert.Empty(conversion.errors)
         Assert.Single(conversion.messages)

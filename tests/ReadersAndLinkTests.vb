@@ -239,14 +239,20 @@ Public Class ReadersAndLinkTests
         Assert.Equal(90, Commons.StatusCode)
     End Sub
 
+    ''' <summary>
+    ''' Options whose first line is 0 are rejected before any flag is applied, and Do_SIRCAD shows
+    ''' the menu again (answered here with an unknown action, which ends the chain).
+    ''' </summary>
     <Fact>
-    Public Sub DoConvSettingRejectsOptionsWhoseFirstLineIsZero()
-        StartLink(Options(0, 0, 0, 0, 0, 0, 0, 0, 1))
+    Public Sub RejectedOptionsShowTheMenuAgain()
+        Dim answerFile As String = StartLink(Nothing)
+        File.WriteAllText(answerFile, "job=" & SIRCADdata.JobDataPath & vbLf & Options(0, 0, 0, 0, 0, 0, 0, 0, 1) & vbLf & "menu=99")
         ConvertSIRCADSettingData.KisoFlag = False
 
-        Assert.False(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))
+        Assert.False(DoSIRCAD.Do_SIRCAD(DoSIRCAD.dllFullPath))
 
         Assert.False(ConvertSIRCADSettingData.KisoFlag)
+        Assert.Equal("99", File.ReadAllLines(MenuResultFile()).Last())
     End Sub
 #End Region
 

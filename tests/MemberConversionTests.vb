@@ -163,8 +163,8 @@ Public Class MemberConversionTests
             Assert.Equal(2, New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralColumns).OfClass(GetType(FamilyInstance)).ToElements().Count)
             Dim girder As FamilyInstance = Assert.Single(New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralFraming).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList())
             Assert.Equal("標準ファミリ一般梁", girder.Symbol.Family.Name)
-            ' The type: storey "2", the mark, and the axis name BuildSolidGeometry gives a solid without shape code (PointFlag 0).
-            Assert.Equal("2G1M", girder.Symbol.Name)
+            ' The type: storey "2" and the mark; the default axis name of a solid without shape code adds no suffix.
+            Assert.Equal("2G1", girder.Symbol.Name)
             Dim curve As Curve = DirectCast(girder.Location, LocationCurve).Curve
             Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
             Assert.Equal({300.0, 700}, {EncodedStringTable.DecodeAt94Len2(), EncodedStringTable.DecodeDefaultMark()}.Select(Function(n) Math.Round(girder.Symbol.LookupParameter(n).AsDouble() * 304.8, 6)))

@@ -1330,10 +1330,10 @@ Partial Friend NotInheritable Class EncodedStringTable
             32, 0, 254, 115, 52, 88, 83, 98, 97, 48, 179, 48, 243, 48, 175, 48, 234, 48, 252, 48, 200, 48, 68, 0,
             49, 0, 48, 0, 68, 0, 179, 48, 243, 48, 175, 48, 234, 48, 252, 48, 200, 48, 32, 0, 45, 0, 32, 0,
             254, 115, 52, 88, 83, 98, 97, 48, 179, 48, 243, 48, 175, 48, 234, 48, 252, 48, 200, 48, 101, 89, 76, 136,
-            88, 0, 89, 0, 11, 78, 138, 48, 254, 82, 77, 145, 67, 0, 84, 0, 48, 0, 49, 0, 72, 0, 79, 0,
+            88, 0, 89, 0, 32, 0, 32, 0, 32, 0, 32, 0, 67, 0, 84, 0, 48, 0, 49, 0, 72, 0, 79, 0,
             79, 0, 80, 0, 46, 0, 34, 0, 32, 0, 58, 0, 32, 0, 213, 48, 161, 48, 223, 48, 234, 48, 146, 48,
             237, 48, 252, 48, 201, 48, 87, 48, 126, 48, 87, 48, 95, 48, 26, 255, 44, 0, 72, 0, 84, 0, 49, 0,
-            52, 108, 115, 94, 70, 0, 79, 0, 85, 0, 78, 0, 68, 0, 65, 0, 84, 0, 73, 0, 79, 0, 78, 0,
+            32, 0, 32, 0, 70, 0, 79, 0, 85, 0, 78, 0, 68, 0, 65, 0, 84, 0, 73, 0, 79, 0, 78, 0,
             32, 0, 70, 0, 76, 0, 41, 0, 71, 0, 101, 0, 116, 0, 77, 0, 97, 0, 116, 0, 101, 0, 114, 0,
             105, 0, 97, 0, 108, 0, 115, 0, 70, 0, 111, 0, 114, 0, 109, 0, 70, 0, 66, 0, 66, 0, 123, 0,
             48, 0, 125, 0, 95, 0, 123, 0, 49, 0, 125, 0, 95, 0, 123, 0, 50, 0, 125, 0, 250, 87, 14, 121,
@@ -1421,7 +1421,7 @@ Partial Friend NotInheritable Class EncodedStringTable
             83, 0, 84, 0, 65, 0, 73, 0, 82, 0, 83, 0, 232, 144, 80, 103, 110, 48, 92, 79, 16, 98, 45, 78,
             107, 48, 168, 48, 233, 48, 252, 48, 76, 48, 122, 118, 31, 117, 87, 48, 126, 48, 87, 48, 95, 48, 2, 48,
             209, 145, 94, 92, 252, 146, 80, 103, 32, 0, 48, 0, 49, 0, 87, 0, 65, 0, 76, 0, 76, 0, 66, 0,
-            82, 0, 65, 0, 67, 0, 69, 0, 48, 0, 80, 0, 89, 0, 88, 0, 77, 0, 82, 0, 65, 0, 65, 0,
+            82, 0, 65, 0, 67, 0, 69, 0, 48, 0, 80, 0, 89, 0, 88, 0, 32, 0, 82, 0, 65, 0, 65, 0,
             77, 0, 83, 0, 77, 0, 83, 0, 32, 0, 61, 0, 32, 0, 44, 0, 67, 0, 79, 0, 76, 0, 85, 0,
             77, 0, 78, 0, 87, 0, 87, 0, 84, 0, 72, 0, 65, 0, 73, 0, 87, 0, 88, 0, 87, 0, 72, 0,
             65, 0, 73, 0, 47, 0, 73, 0, 110, 0, 105, 0, 47, 0, 84, 0, 65, 0, 76, 0, 84, 0, 65, 0,
@@ -3095,10 +3095,6 @@ Partial Friend NotInheritable Class EncodedStringTable
         Return _textEncoding.GetString(_encodedData, 31802, 2)
     End Function
 
-    Friend Shared Function DecodeDownSlopeText() As String
-        Return _textEncoding.GetString(_encodedData, 31804, 8)
-    End Function
-
     Friend Shared Function DecodeElementTypeText() As String
         Return _textEncoding.GetString(_encodedData, 31812, 4)
     End Function
@@ -3137,10 +3133,6 @@ Partial Friend NotInheritable Class EncodedStringTable
 
     Friend Shared Function DecodeFlagMark() As String
         Return _textEncoding.GetString(_encodedData, 31870, 2)
-    End Function
-
-    Friend Shared Function DecodeFlatSlopeText() As String
-        Return _textEncoding.GetString(_encodedData, 31872, 4)
     End Function
 
     Friend Shared Function DecodeFloorKey() As String
@@ -3725,10 +3717,6 @@ Partial Friend NotInheritable Class EncodedStringTable
 
     Friend Shared Function DecodeToriCode2() As String
         Return _textEncoding.GetString(_encodedData, 33998, 2)
-    End Function
-
-    Friend Shared Function DecodeTreeNameM() As String
-        Return _textEncoding.GetString(_encodedData, 34000, 2)
     End Function
 
     Friend Shared Function DecodeTreeNameM2() As String
@@ -4603,6 +4591,10 @@ Partial Friend NotInheritable Class EncodedStringTable
         Return _textEncoding.GetString(_encodedData, 36822, 8)
     End Function
 
+    Friend Shared Function DecodeDownSlopeText() As String
+        Return _textEncoding.GetString(_encodedData, 36830, 2)
+    End Function
+
     Friend Shared Function Ω() As String
         Return _textEncoding.GetString(_encodedData, 36830, 2)
     End Function
@@ -4653,6 +4645,14 @@ Partial Friend NotInheritable Class EncodedStringTable
 
     Friend Shared Function И() As String
         Return _textEncoding.GetString(_encodedData, 36936, 2)
+    End Function
+
+    Friend Shared Function DecodeFlatSlopeText() As String
+        Return _textEncoding.GetString(_encodedData, 36938, 2)
+    End Function
+
+    Friend Shared Function DecodeTreeNameM() As String
+        Return _textEncoding.GetString(_encodedData, 36938, 2)
     End Function
 
     Friend Shared Function К() As String

@@ -51,6 +51,8 @@ Namespace Autodesk.Revit.Creation
         End Sub
 
         Public Function NewFamilyInstance(location As XYZ, symbol As FamilySymbol, level As Level, structuralType As StructuralType) As FamilyInstance
+            ' A beam or brace placed at a point gets a location line of default length from it.
+            If structuralType = StructuralType.Beam OrElse structuralType = StructuralType.Brace Then Return Place(symbol, Nothing, level, structuralType, "Curve", Line.CreateBound(location, location + XYZ.BasisX))
             Return Place(symbol, Nothing, level, structuralType, "Point", location)
         End Function
 

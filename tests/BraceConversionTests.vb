@@ -47,7 +47,7 @@ Public Class BraceConversionTests
     ''' 5.5, 8 and 0.
     ''' </summary>
     Private Shared Sub WriteBraceSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """V1""" & vbCrLf & "1,1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "V1", "1,1")
         Dim data(63) As Byte
         ConversionTests.Field("V1", 7).CopyTo(data, 0)                                  ' FUGO
         ConversionTests.Field(EncodedStringTable.DecodeAt96Len2(), 2).CopyTo(data, 7)   ' Pat

@@ -151,6 +151,14 @@ Public Class ConversionTests
     End Sub
 
     ''' <summary>
+    ''' A point file (text, read with the section files): the count of marks (1), the mark, then
+    ''' its section record numbers (one per storey or level).
+    ''' </summary>
+    Friend Shared Sub WritePointFile(ByVal fileName As String, ByVal mark As String, ByVal records As String)
+        File.WriteAllText(fileName, "1" & vbCrLf & """" & mark & """" & vbCrLf & records & vbCrLf)
+    End Sub
+
+    ''' <summary>
     ''' The polygon file (layout in SIRCADReadHAI.ReadPolygonArrayNew): 32 header bytes, the count,
     ''' then the records written by the given writers.
     ''' </summary>

@@ -33,7 +33,7 @@ Public Class FoundationConversionTests
     ''' isolated footing), 2000 x 2000, 1500 deep, its piles 1000 across and 10000 long.
     ''' </summary>
     Private Shared Sub WriteFootingSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """F1""" & vbCrLf & "1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "F1", "1")
         Dim data(127) As Byte
         ConversionTests.Field("F1", 5).CopyTo(data, 0)                      ' Dummy
         BitConverter.GetBytes(1S).CopyTo(data, 5)           ' Type

@@ -55,7 +55,7 @@ Public Class MemberConversionTests
     ''' RC section file (layout in SIRCADReadSTA.Access3RCsta): record 1, C1, a 500 x 500 rectangle.
     ''' </summary>
     Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """C1""" & vbCrLf & "1,1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "C1", "1,1")
         Dim data(255) As Byte
         ConversionTests.Field("C1", 7).CopyTo(data, 0)          ' FUGO
         ConversionTests.Field("", 1).CopyTo(data, 7)            ' KEIJYO: not the circle
@@ -86,7 +86,7 @@ Public Class MemberConversionTests
     ''' both ends and in the middle.
     ''' </summary>
     Private Shared Sub WriteGirderSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """G1""" & vbCrLf & "1,1,1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "G1", "1,1,1")
         Dim data(255) As Byte
         ConversionTests.Field("G1", 9).CopyTo(data, 0)          ' FUGO
         ConversionTests.Field("", 1).CopyTo(data, 9)            ' Type

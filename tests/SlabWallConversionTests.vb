@@ -74,7 +74,7 @@ Public Class SlabWallConversionTests
     ''' (layout in SIRCADReadSTA.Access3SLsta): record 1, S1, the given thickness.
     ''' </summary>
     Private Shared Sub WriteSlabSectionFiles(ByVal thickness As Single)
-        File.WriteAllText(DataIO.ReadIn(EncodedStringTable.SlbPointKey()), "1" & vbCrLf & """S1""" & vbCrLf & "1" & vbCrLf)
+        ConversionTests.WritePointFile(DataIO.ReadIn(EncodedStringTable.SlbPointKey()), "S1", "1")
         Dim data(255) As Byte
         ConversionTests.Field("S1", 7).CopyTo(data, 0)                      ' FUGO1, FUGO2, FUGO3
         BitConverter.GetBytes(thickness).CopyTo(data, 7)    ' ATU
@@ -86,7 +86,7 @@ Public Class SlabWallConversionTests
     ''' 128-byte records): record 1, W1, 200 thick.
     ''' </summary>
     Private Shared Sub WriteWallSectionFiles()
-        File.WriteAllText(DataIO.ReadIn(EncodedStringTable.WwPointKey()), "1" & vbCrLf & """W1""" & vbCrLf & "1" & vbCrLf)
+        ConversionTests.WritePointFile(DataIO.ReadIn(EncodedStringTable.WwPointKey()), "W1", "1")
         Dim data(127) As Byte
         ConversionTests.Field("W1", 7).CopyTo(data, 0)                      ' FUGO
         BitConverter.GetBytes(200.0F).CopyTo(data, 7)       ' ATU

@@ -56,7 +56,7 @@ Public Class SteelConversionTests
     ''' Dan(0), Dan(1), both C1, the H pattern at head (T) and foot (B), H-400x300x10x16 in X and Y.
     ''' </summary>
     Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """C1""" & vbCrLf & "1,1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "C1", "1,1")
         Dim data(255) As Byte
         For Each dan As Integer In {0, 128}
             ConversionTests.Field("C1", 128).CopyTo(data, dan)                ' FUGO (7), Type, then blanks
@@ -99,7 +99,7 @@ Public Class SteelConversionTests
     ''' both ends and in the middle, no end lengths.
     ''' </summary>
     Private Shared Sub WriteGirderSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
-        File.WriteAllText(pointFile, "1" & vbCrLf & """G1""" & vbCrLf & "1,1,1" & vbCrLf)
+        ConversionTests.WritePointFile(pointFile, "G1", "1,1,1")
         Dim data(127) As Byte
         ConversionTests.Field("G1", 128).CopyTo(data, 0)        ' FUGO (8), Type, then blanks
         For Each at As Integer In {9, 28, 47}                   ' LTP, CTP, RTP, each followed by HH BB TW TF and MM

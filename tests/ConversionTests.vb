@@ -18,6 +18,8 @@ Public Class ConversionTests
     Private ReadOnly folders As New List(Of String)
     Friend ReadOnly messages As New List(Of String)
     Friend ReadOnly errors As New List(Of Exception)
+    ''' <summary>Message boxes with one of these texts are answered Yes (the others No).</summary>
+    Friend ReadOnly yesTexts As New List(Of String)
     Private ReadOnly activated As New HashSet(Of Form)
     Private ReadOnly results As New Dictionary(Of Form, DialogResult)
     Private WithEvents closer As Timer
@@ -45,7 +47,7 @@ Public Class ConversionTests
     ''' <summary>
     ''' Plays the window manager's and the user's part. Xvfb has no window manager, so a shown
     ''' dialog is never activated: the add-in's forms (which work in Activated) are activated here,
-    ''' once each. Every message box is answered No and its text kept.
+    ''' once each. Every message box is answered No (Yes when its message is one of yesTexts) and its text kept.
     ''' </summary>
     Private Sub closer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles closer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -54,7 +56,8 @@ Public Class ConversionTests
                 f.BeginInvoke(New Action(Of Form)(AddressOf Activate), f)
             ElseIf f.GetType().Name.Contains("MessageBox") Then
                 messages.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
-                f.DialogResult = DialogResult.No
+                Dim text As Object = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)
+                f.DialogResult = If(yesTexts.Contains(CStr(text)), DialogResult.Yes, DialogResult.No)
                 f.Close()
             End If
         Next
@@ -129,7 +132,7 @@ Public Class ConversionTests
         Return Encoding.ASCII.GetBytes(text.PadRight(length))
     End Function
 
-    Friend Shared Sub WriteGridFile(ByVal fileName As String)
+    Friend Shared Sub WriteGridFile(ByVal fileName As String, Optional ByVal positions As Double() = Nothing)
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))
             ' Type, Xspan, Yspan, Zkai1 (above ground), Zkai2 (basement), Zkai3 (penthouse), KKAI
@@ -141,7 +144,7 @@ Public Class ConversionTests
             For i As Short = 1 To 3 + 3 + 3
                 w.Write(i)  ' span name codes
             Next
-            For Each v As Double In {0, 6000, 12000, 0, 5000, 10000, 0, 3500, 7000}
+            For Each v As Double In If(positions, {0, 6000, 12000, 0, 5000, 10000, 0, 3500, 7000})
                 w.Write(v)
             Next
             For Each name As String In {"X1", "X2", "X3", "Y1", "Y2", "Y3", "1FL", "2FL", "RFL"}

@@ -42,7 +42,7 @@ Public Class MemberConversionTests
     ''' The RC member file (layout in SIRCADReadHAI.Access3RChai): one 96-byte record per grid point
     ''' and storey, all blank but the columns', which hold the mark C1 (TKai 0: up to the next level).
     ''' </summary>
-    Private Shared Sub WriteColumnMemberFile(ByVal fileName As String, ByVal ParamArray haiRecs As Integer())
+    Friend Shared Sub WriteColumnMemberFile(ByVal fileName As String, ByVal ParamArray haiRecs As Integer())
         Dim data(3 * 3 * 3 * 96 - 1) As Byte    ' grid points 3 x 3, storeys 0 to 2
         For Each haiRec As Integer In haiRecs
             ConversionTests.Field("C1", 32).CopyTo(data, (haiRec - 1) * 96)
@@ -54,7 +54,7 @@ Public Class MemberConversionTests
     ''' The RC point file (text: count, marks, then one section record per mark and storey) and the
     ''' RC section file (layout in SIRCADReadSTA.Access3RCsta): record 1, C1, a 500 x 500 rectangle.
     ''' </summary>
-    Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
+    Friend Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
         ConversionTests.WritePointFile(pointFile, "C1", "1,1")
         Dim data(255) As Byte
         ConversionTests.Field("C1", 7).CopyTo(data, 0)          ' FUGO

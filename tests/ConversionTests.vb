@@ -118,7 +118,7 @@ Public Class ConversionTests
     End Function
 
     ''' <summary>A text as the readers take it: Int32 character count, then the characters.</summary>
-    Private Shared Sub WriteText(ByVal w As BinaryWriter, ByVal text As String)
+    Friend Shared Sub WriteText(ByVal w As BinaryWriter, ByVal text As String)
         w.Write(text.Length)
         w.Write(Encoding.ASCII.GetBytes(text))
     End Sub

@@ -18,7 +18,7 @@ Public Class MemberConversionTests
     ''' An RC column (LineID 2102, the RC member file): section record 1, mark C1, 500 x 500
     ''' around the job position (x, y), from Z 0 to 3500 (storey 1FL-2FL).
     ''' </summary>
-    Private Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double) As Action(Of BinaryWriter)
+    Friend Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double) As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each z As Double In {0, 3500}
             corners.AddRange({New Double() {x - 250, y - 250, z}, New Double() {x + 250, y - 250, z}, New Double() {x + 250, y + 250, z}, New Double() {x - 250, y + 250, z}})

@@ -61,13 +61,8 @@ Public Class ReadersAndLinkTests
 #End Region
 
 #Region "Binary job files"
-    ''' <summary>A text as the readers take it: Int32 character count, then the characters.</summary>
-    Private Shared Sub WriteText(ByVal w As BinaryWriter, ByVal text As String)
-        w.Write(text.Length)
-        w.Write(Encoding.ASCII.GetBytes(text))
-    End Sub
 
-    Private Shared Sub WritePoint(ByVal w As BinaryWriter, ByVal x As Double, ByVal y As Double, ByVal z As Double)
+    Friend Shared Sub WritePoint(ByVal w As BinaryWriter, ByVal x As Double, ByVal y As Double, ByVal z As Double)
         w.Write(x) : w.Write(y) : w.Write(z)
     End Sub
 
@@ -95,9 +90,23 @@ Public Class ReadersAndLinkTests
                 w.Write(v)
             Next
             For Each name As String In {"X1", "X2", "X3", "X4", "Y1", "Y2", "Y3", "1FL", "RFL", "PHRFL"}
-                WriteText(w, name)
+                ConversionTests.WriteText(w, name)
             Next
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The head of a column detail file (layout in SIRCADReadHAI.DetailRead) with one detail: 32
+    ''' bytes, the count, the mark C1, grid point X1/Y1 from level 1 to 2, the start point (0, 0, 0).
+    ''' </summary>
+    Friend Shared Sub WriteColumnDetailHead(ByVal w As BinaryWriter)
+        w.Write(New Byte(31) {})
+        w.Write(1)
+        ConversionTests.WriteText(w, "C1")
+        For Each v As Short In {1S, 1S, 1S, 0S, 1S, 1S, 2S}  ' StX StY StZ StO EnX EnY EnZ
+            w.Write(v)
+        Next
+        WritePoint(w, 0, 0, 0)
     End Sub
 
     ''' <summary>
@@ -106,18 +115,12 @@ Public Class ReadersAndLinkTests
     ''' </summary>
     Private Shared Sub WriteColumnDetailFile(ByVal fileName As String, Optional ByVal whole As Boolean = True)
         Using w As New BinaryWriter(File.Create(fileName))
-            w.Write(New Byte(31) {})
-            w.Write(1)
-            WriteText(w, "C1")
-            For Each v As Short In {1S, 1S, 1S, 0S, 1S, 1S, 2S}  ' StX StY StZ StO EnX EnY EnZ
-                w.Write(v)
-            Next
-            WritePoint(w, 0, 0, 0)
+            WriteColumnDetailHead(w)
             If Not whole Then Return
             WritePoint(w, 0, 0, 3500)
             WritePoint(w, 1, 0, 0)
             WritePoint(w, 0, 1, 0)
-            WriteText(w, "RCSTA") : WriteText(w, "") : WriteText(w, "")
+            ConversionTests.WriteText(w, "RCSTA") : ConversionTests.WriteText(w, "") : ConversionTests.WriteText(w, "")
             w.Write(0S)                                 ' Maru
             w.Write(1S) : w.Write(600.0R) : w.Write(700.0R)
             For Each v As Short In {40S, 40S, 40S, 40S}  ' covers
@@ -125,13 +128,13 @@ Public Class ReadersAndLinkTests
             Next
             w.Write(1S)                                 ' hoop blocks
             w.Write(0S)                                 ' no OrgData
-            WriteText(w, "D") : WriteText(w, "10") : WriteText(w, "SD295")
+            ConversionTests.WriteText(w, "D") : ConversionTests.WriteText(w, "10") : ConversionTests.WriteText(w, "SD295")
             For Each v As Short In {0S, 1S, 100S, 1S}    ' SpFlag Typ Pit HoopNum
                 w.Write(v)
             Next
             WriteSolid(w, 100, 100)
             w.Write(1S)                                 ' main bars
-            WriteText(w, "D") : WriteText(w, "22") : WriteText(w, "SD345")
+            ConversionTests.WriteText(w, "D") : ConversionTests.WriteText(w, "22") : ConversionTests.WriteText(w, "SD345")
             WriteSolid(w, 0, 3500)
             WritePoint(w, 0, 0, 1)
             WritePoint(w, 0, 0, 0)

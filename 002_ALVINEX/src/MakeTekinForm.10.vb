@@ -49,6 +49,44 @@ Partial Public Class MakeTekinForm
         CalcFigure.TransUnit(ax, ay, az)
         Dim normal As New XYZ(ay, -ax, 0)
 
+        Return PlaceMainBars(uiApp, doc, detail, host, normal, z)
+    End Function
+
+    ''' <summary>
+    ''' Main bars of the column detail at detailIndex (ProcessColumnRebar's six-argument call; the
+    ''' seven-argument form serves footings and piles), as GirMainAbaraRebarKisnum places a girder's:
+    ''' one standard bar per Shukin block along its Main points, plus the anchorage pieces
+    ''' TeiBlock1/TeiBlock2. Bars are hosted on the column found in ColInfoForRebar by the detail's
+    ''' start and end indices and lie in a plane across the column's X axis (normal XVec). Returns
+    ''' False when no host entry matches or a bar type cannot be made; a bar that fails is logged
+    ''' and skipped. hx, hy and hz are the detail's start indices.
+    ''' </summary>
+    Private Function CreateDetailRebars(ByVal uiApp As UIApplication, ByVal doc As Document, ByVal detailIndex As Long,
+                                        ByVal hx As Integer, ByVal hy As Integer, ByVal hz As Integer) As Boolean
+        Dim detail As ScadPolyStructure.srDetail3D2Structure = SIRCADdata.Detail3DArrayNew_Col(CInt(detailIndex))
+        Dim host As Element = Nothing
+        For j As Integer = 1 To SIRCADdata.ColInfoForRebarN
+            With SIRCADdata.ColInfoForRebar(j)
+                If .Eid IsNot Nothing AndAlso .STX = detail.StX AndAlso .STY = detail.StY AndAlso .STZ = detail.StZ AndAlso
+                   .ENX = detail.EnX AndAlso .ENY = detail.EnY AndAlso .ENZ = detail.EnZ Then
+                    host = doc.GetElement(.Eid)
+                    Exit For
+                End If
+            End With
+        Next
+        If host Is Nothing Then Return False
+
+        Return PlaceMainBars(uiApp, doc, detail, host, New XYZ(detail.XVec.X, detail.XVec.Y, detail.XVec.Z))
+    End Function
+
+    ''' <summary>
+    ''' One standard bar per Shukin block of the detail along its Main points, plus the anchorage
+    ''' pieces TeiBlock1/TeiBlock2 as bars of the same type, hosted on host in the plane of normal;
+    ''' with a plate level (a girder's), a plate nut at each end whose PlateFlg is set. Returns False
+    ''' when a bar type cannot be made; a bar that fails is logged and skipped.
+    ''' </summary>
+    Private Function PlaceMainBars(ByVal uiApp As UIApplication, ByVal doc As Document, ByVal detail As ScadPolyStructure.srDetail3D2Structure,
+                                   ByVal host As Element, ByVal normal As XYZ, Optional ByVal plateLevel As Integer? = Nothing) As Boolean
         For k As Integer = 1 To detail.ShukinNum
             With detail.Shukin(k)
                 Dim diameter As Double = ScadTool.GetIntegerFromString(.Tkei)
@@ -66,12 +104,12 @@ Partial Public Class MakeTekinForm
                     CreateMainBar(doc, host, barType, normal, .TeiBlock2(t).XYZ, .TeiBlock2(t).PointNum, detail.Fgo)
                 Next
 
-                ' Plate nuts sit on the bar end, turned along the bar's last segment; z is the
+                ' Plate nuts sit on the bar end, turned along the bar's last segment, on the
                 ' girder's level.
                 Dim n As Integer = .Main.PointNum
-                If n >= 2 Then
-                    If .PlateFlg1 <> 0 Then PlaceNutsBetweenPoints(uiApp, doc, ToRevitPoint(.Main.XYZ(1)), ToRevitPoint(.Main.XYZ(2)), z, diameter)
-                    If .PlateFlg2 <> 0 Then PlaceNutsBetweenPoints(uiApp, doc, ToRevitPoint(.Main.XYZ(n)), ToRevitPoint(.Main.XYZ(n - 1)), z, diameter)
+                If plateLevel.HasValue AndAlso n >= 2 Then
+                    If .PlateFlg1 <> 0 Then PlaceNutsBetweenPoints(uiApp, doc, ToRevitPoint(.Main.XYZ(1)), ToRevitPoint(.Main.XYZ(2)), plateLevel.Value, diameter)
+                    If .PlateFlg2 <> 0 Then PlaceNutsBetweenPoints(uiApp, doc, ToRevitPoint(.Main.XYZ(n)), ToRevitPoint(.Main.XYZ(n - 1)), plateLevel.Value, diameter)
                 End If
             End With
         Next

@@ -38,7 +38,7 @@ Partial Public Class MakeTekinForm
                     GuageLbl2.Refresh()
                     Application.DoEvents()
 
-                    bRef = CreateDetailRebars(uidoc, doc, colow, ZahyouStX, ZahyouStY, ZahyouStZ, False)
+                    bRef = CreateDetailRebars(uidoc, doc, colow, ZahyouStX, ZahyouStY, ZahyouStZ)
                     If bRef = False Then
 
                     End If
@@ -74,7 +74,7 @@ Partial Public Class MakeTekinForm
                 GuageLbl2.Refresh()
                 Application.DoEvents()
 
-                bRef = CreateDetailRebars(uidoc, doc, colow, ZahyouStX, ZahyouStY, ZahyouStZ, False)
+                bRef = CreateDetailRebars(uidoc, doc, colow, ZahyouStX, ZahyouStY, ZahyouStZ)
                 If bRef = False Then
 
                 End If

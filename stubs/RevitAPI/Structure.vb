@@ -1,6 +1,6 @@
 ' Stand-in for Autodesk Revit's API (not Revit), written from the calls of the ALVINEX add-in.
-' Autodesk.Revit.DB.Structure: analytical elements, rebar and their types. Associations, rebar layout and
-' cover types are recorded, not computed.
+' Autodesk.Revit.DB.Structure: analytical elements, rebar and their types. Associations and cover types are
+' recorded, not computed; a rebar set's bar positions follow its layout (number and spacing along the normal).
 
 Imports Autodesk.Revit.DB
 
@@ -33,6 +33,11 @@ Namespace Autodesk.Revit.DB.Structure
     Public Enum RebarHookOrientation
         Right = -1
         Left = 1
+    End Enum
+
+    Public Enum MultiplanarOption
+        IncludeOnlyPlanarCurves = 0
+        IncludeAllMultiplanarCurves = 1
     End Enum
 
     Public Class AnalyticalElement
@@ -136,6 +141,35 @@ Namespace Autodesk.Revit.DB.Structure
 
         Public Function GetShapeDrivenAccessor() As RebarShapeDrivenAccessor
             Return New RebarShapeDrivenAccessor(Me)
+        End Function
+
+        Public Function GetHostId() As ElementId
+            Return IdOf("HostId")
+        End Function
+
+        ' Bars in the set: the layout's number, 1 without a layout.
+        Public ReadOnly Property NumberOfBarPositions As Integer
+            Get
+                Return V("LayoutNumber", 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property MaxSpacing As Double
+            Get
+                Return V("LayoutSpacing", 0.0)
+            End Get
+        End Property
+
+        ' Centre line of one bar of a bar made from curves: the curves moved by index x spacing along the
+        ' normal (against it when the bars are not on the normal side). Hooks and bend radii are not drawn.
+        Public Function GetCenterlineCurves(adjustForSelfIntersection As Boolean, suppressHooks As Boolean, suppressBendRadius As Boolean,
+                                            multiplanarOption As MultiplanarOption, barPositionIndex As Integer) As IList(Of Curve)
+            If barPositionIndex < 0 OrElse barPositionIndex >= NumberOfBarPositions Then Throw New ArgumentOutOfRangeException(NameOf(barPositionIndex))
+            Dim curves = V(Of List(Of Curve))("Curves")
+            If curves Is Nothing Then Throw New InvalidOperationException("The bar is not made from curves.")
+            Dim side As Double = If(V("LayoutFlags", "True").StartsWith("True"), 1, -1)
+            Dim shift = V(Of XYZ)("DirNormal").Normalize() * (MaxSpacing * barPositionIndex * side)
+            Return curves.Select(Function(c) c.Mapped(Function(p) p + shift)).ToList()
         End Function
 
         Private Shared Function Make(document As Document, barType As RebarBarType, host As Element) As Rebar

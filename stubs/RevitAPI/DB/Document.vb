@@ -242,6 +242,8 @@ Namespace Autodesk.Revit.DB
             fs.SetCompoundStructure(CompoundStructure.CreateSingleLayerCompoundStructure(MaterialFunctionAssignment.Structure, 300 / 304.8, New ElementId(-1)))
             add(fs, "Foundation Slab 300mm", BuiltInCategory.OST_StructuralFoundation)
             Dim ct As New [Structure].RebarCoverType : ct.Data("CoverDistance") = 1.5 / 12 : add(ct, "Interior (framing, columns)", 0)
+            Dim bt As New [Structure].RebarBarType : add(bt, "10M", 0) : bt.InitParam(BuiltInParameter.REBAR_BAR_DIAMETER, 11.3 / 304.8)
+            Dim ht As New [Structure].RebarHookType : add(ht, "Standard - 90 deg.", 0) : ht.InitParam(BuiltInParameter.REBAR_HOOK_ANGLE, Math.PI / 2)
             Loading = False
         End Sub
     End Class

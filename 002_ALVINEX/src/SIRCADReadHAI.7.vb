@@ -65,7 +65,7 @@ Partial Public Class SIRCADReadHAI
                             SIRCADdata.HBRAhaiInfo(LopCntZ).RecNum = hRecZ(LopCntZ)
                             SIRCADdata.HBRAhaiInfo(LopCntZ).HeadRec = hHeadRecZ(LopCntZ)
 
-                            ReadPTR = ((LopCntZ - 1L) * 6L) + 1
+                            ReadPTR = (LopCntZ * 6L) + 1
 
                             Dim sVal As Short = CShort(SIRCADdata.HBRAhaiInfo(LopCntZ).RecNum)
                             FilePut(ReadSize, sVal, ReadPTR)

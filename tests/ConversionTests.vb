@@ -20,6 +20,8 @@ Public Class ConversionTests
     Friend ReadOnly errors As New List(Of Exception)
     ''' <summary>Message boxes with one of these texts are answered Yes (the others No).</summary>
     Friend ReadOnly yesTexts As New List(Of String)
+    ''' <summary>Option lines that ReadJob sets to another value than 1 (line, value).</summary>
+    Friend ReadOnly optionValues As New Dictionary(Of Integer, Double)
     Private ReadOnly activated As New HashSet(Of Form)
     Private ReadOnly results As New Dictionary(Of Form, DialogResult)
     Private WithEvents closer As Timer
@@ -211,9 +213,9 @@ Public Class ConversionTests
     End Function
 
     ''' <summary>
-    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line and the
-    ''' given lines set to 1) through the link helper, the grid file, the polygons, the member and
-    ''' section files written by <paramref name="writeFiles"/>, then ReadDataForm.
+    ''' The job as DoSIRCAD.Convert_SircadData reads it: the options (the accept line, the given
+    ''' lines set to 1, then optionValues) through the link helper, the grid file, the polygons, the
+    ''' member and section files written by <paramref name="writeFiles"/>, then ReadDataForm.
     ''' </summary>
     Friend Sub ReadJob(ByVal optionLines As Integer(), ByVal writeFiles As Action, ByVal ParamArray polygons As Action(Of BinaryWriter)())
         NewJob()
@@ -221,6 +223,9 @@ Public Class ConversionTests
         values(0) = 1
         For Each line As Integer In optionLines
             values(line - 1) = 1
+        Next
+        For Each v As KeyValuePair(Of Integer, Double) In optionValues
+            values(v.Key - 1) = v.Value
         Next
         File.WriteAllText(DoSIRCAD.tempFolder & "answers.txt", "options=" & String.Join(",", values))
         Assert.True(DoSIRCAD.Do_ConvSetting(SIRCADdata.JobDataPath))

@@ -30,7 +30,7 @@ Public Class MemberConversionTests
     ''' An RC girder (LineID 2203, the girder member file, section file of the girders): record 1,
     ''' mark G1, 300 x 700 along X at Y 5000 from X 0 to 6000, its top at Z 3500 (level 2FL).
     ''' </summary>
-    Private Shared Function GirderPolygon(ByVal haiRec As Integer) As Action(Of BinaryWriter)
+    Friend Shared Function GirderPolygon(ByVal haiRec As Integer) As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each x As Double In {0, 6000}
             corners.AddRange({New Double() {x, 4850, 2800}, New Double() {x, 5150, 2800}, New Double() {x, 5150, 3500}, New Double() {x, 4850, 3500}})
@@ -69,7 +69,7 @@ Public Class MemberConversionTests
     ''' layers of 24 (ScadTool.GhiRec), all blank but the girder's: mark G1, from grid point
     ''' X1/Y2 to X2/Y2.
     ''' </summary>
-    Private Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer)
+    Friend Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer)
         Dim data(4 * 24 * 128 - 1) As Byte
         Dim at As Integer = (haiRec - 1) * 128
         ConversionTests.Field("G1", 32).CopyTo(data, at)        ' FUGO, then YORIT, YORIS, LSUIHEI, RSUIHEI, Level, STLCR
@@ -85,7 +85,7 @@ Public Class MemberConversionTests
     ''' girder section file (layout in SIRCADReadSTA.Access3RGsta): record 1, G1, 300 x 700 at
     ''' both ends and in the middle.
     ''' </summary>
-    Private Shared Sub WriteGirderSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
+    Friend Shared Sub WriteGirderSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
         ConversionTests.WritePointFile(pointFile, "G1", "1,1,1")
         Dim data(255) As Byte
         ConversionTests.Field("G1", 9).CopyTo(data, 0)          ' FUGO

@@ -215,7 +215,7 @@ Partial Public Class MakeTekinForm
                         rvy = GirInfoForRebar(Nrebar).Pos2.Y - GirInfoForRebar(Nrebar).Pos1.Y
                         rvz = GirInfoForRebar(Nrebar).Pos2.Z - GirInfoForRebar(Nrebar).Pos1.Z
                         ReferencePoint = New XYZ(rvx, rvy, rvz)
-                        FamilySymName = "First Hook Type"
+                        FamilySymName = App.Resources.EncodedStringTable.DecodeText197()
                         hookdia = 6.0#
                         ' Both hook types are requested with identical arguments. Either lookup
                         ' failing aborts the function.
@@ -412,7 +412,7 @@ Partial Public Class MakeTekinForm
                             rvy = GirInfoForRebar(Nrebar).Pos2.Y - GirInfoForRebar(Nrebar).Pos1.Y
                             rvz = GirInfoForRebar(Nrebar).Pos2.Z - GirInfoForRebar(Nrebar).Pos1.Z
                             ReferencePoint = New XYZ(rvx, rvy, rvz)
-                            FamilySymName = "First Hook Type"
+                            FamilySymName = App.Resources.EncodedStringTable.DecodeText197()
                             hookdia = 6.0#
                             rHtype = FindOrCreateHookType(MyDocument, FamilySymName, haba, hookdia, 1)
                             If rHtype Is Nothing Then
@@ -585,7 +585,7 @@ Partial Public Class MakeTekinForm
                         rvy = GirInfoForRebar(Nrebar).Pos2.Y - GirInfoForRebar(Nrebar).Pos1.Y
                         rvz = GirInfoForRebar(Nrebar).Pos2.Z - GirInfoForRebar(Nrebar).Pos1.Z
                         ReferencePoint = New XYZ(rvx, rvy, rvz)
-                        FamilySymName = "First Hook Type"
+                        FamilySymName = App.Resources.EncodedStringTable.DecodeText197()
                         hookdia = 6.0#
                         rHtype = FindOrCreateHookType(MyDocument, FamilySymName, haba, hookdia, 1)
                         If rHtype Is Nothing Then
@@ -729,7 +729,7 @@ Partial Public Class MakeTekinForm
                             rvy = GirInfoForRebar(Nrebar).Pos2.Y - GirInfoForRebar(Nrebar).Pos1.Y
                             rvz = GirInfoForRebar(Nrebar).Pos2.Z - GirInfoForRebar(Nrebar).Pos1.Z
                             ReferencePoint = New XYZ(rvx, rvy, rvz)
-                            FamilySymName = "First Hook Type"
+                            FamilySymName = App.Resources.EncodedStringTable.DecodeText197()
                             hookdia = 6.0#
                             rHtype = FindOrCreateHookType(MyDocument, FamilySymName, haba, hookdia, 1)
                             If rHtype Is Nothing Then

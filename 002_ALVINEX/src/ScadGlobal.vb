@@ -10,7 +10,7 @@ Public Module ScadGlobal
     '鉄筋ファミリ(梁Hoop): folder & 2023 & ext, then name & native suffix, as the other rebar families
     Public ReadOnly Property RebarFolderName As String
         Get
-            Return EncodedStringTable.DecodeText183()
+            Return EncodedStringTable.DecodeText181()
         End Get
     End Property
     Public ReadOnly Property RebarFamilyExt As String

@@ -58,17 +58,21 @@ Public Class FoundationConversionTests
     ''' The job with the given options, the footing section files and the footing (LineID 2002) at
     ''' grid point X2/Y2, storey 1 (record (3 x 3) x 1 + 3 x 1 + 2 of ScadTool.AIndToriz), a
     ''' 2000 x 2000 box from Z -1500 to 0, and with <paramref name="pile"/> a pile (LineID 2005) of
-    ''' the same grid record right after it, from Z -1500 down to -11500.
+    ''' the same grid record right after it, from Z -1500 down to -11500; the files of
+    ''' <paramref name="moreFiles"/> besides.
     ''' </summary>
-    Private Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal pile As Boolean)
+    Friend Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal pile As Boolean, Optional ByVal moreFiles As Action = Nothing)
         Dim polygons As New List(Of Action(Of BinaryWriter)) From {FoundationPolygon(2002S, 14, 1000, -1500, 0)}
         If pile Then polygons.Add(FoundationPolygon(2005S, 14, 0, -1500, -11500))
-        job.ReadJob(optionLines, Sub() WriteFootingSectionFiles(DataIO.ReadIn(EncodedStringTable.FfPointKey()), DataIO.ReadIn(EncodedStringTable.FfStaKey())), polygons.ToArray())
+        job.ReadJob(optionLines, Sub()
+                                     WriteFootingSectionFiles(DataIO.ReadIn(EncodedStringTable.FfPointKey()), DataIO.ReadIn(EncodedStringTable.FfStaKey()))
+                                     moreFiles?.Invoke()
+                                 End Sub, polygons.ToArray())
         Assert.Equal({1.0, 2000, 1500}, {SIRCADdata.FFsta(1).Type, SIRCADdata.FFsta(1).BB1, SIRCADdata.FFsta(1).FH1})
     End Sub
 
     ''' <summary>The structural foundation instances of the document (footings and piles).</summary>
-    Private Shared Function Foundations(ByVal doc As Document) As List(Of FamilyInstance)
+    Friend Shared Function Foundations(ByVal doc As Document) As List(Of FamilyInstance)
         Return New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralFoundation).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
     End Function
 

@@ -117,22 +117,32 @@ Public Class RebarConversionTests
     ''' The machine that Revit is installed on: the rebar families come from Revit's own library, at a
     ''' drive path the add-in names (Commons.CheckRevitFamilies, MakeTekinForm), which under Linux is
     ''' taken from the current folder. The Revit stand-in's library (Libraries beside it) is laid out
-    ''' there in a new folder, made the current one.
+    ''' there in a new folder, made the current one until disposed (then the folder before is current
+    ''' again and the machine is removed).
     ''' </summary>
-    Private Shared Function InstallRevitLibrary() As String
-        Dim machine As String = Path.Combine(Path.GetTempPath(), "RebarConversionTests_" & Guid.NewGuid().ToString("N"))
-        Dim standIn As String = Path.GetDirectoryName(GetType(Document).Assembly.Location)
-        For Each f As String In Directory.GetFiles(Path.Combine(standIn, "Libraries"), "*", SearchOption.AllDirectories)
-            Dim target As String = Path.Combine(machine, EncodedStringTable.DecodeText181() & 2023) & f.Substring(standIn.Length)
-            Directory.CreateDirectory(Path.GetDirectoryName(target))
-            File.Copy(f, target)
-        Next
-        Environment.CurrentDirectory = machine
-        Return machine
-    End Function
+    Friend NotInheritable Class RevitMachine
+        Implements IDisposable
+        Private ReadOnly folder As String = Environment.CurrentDirectory
+        Private ReadOnly machine As String = Path.Combine(Path.GetTempPath(), "RebarConversionTests_" & Guid.NewGuid().ToString("N"))
+
+        Public Sub New()
+            Dim standIn As String = Path.GetDirectoryName(GetType(Document).Assembly.Location)
+            For Each f As String In Directory.GetFiles(Path.Combine(standIn, "Libraries"), "*", SearchOption.AllDirectories)
+                Dim target As String = Path.Combine(machine, EncodedStringTable.DecodeText181() & 2023) & f.Substring(standIn.Length)
+                Directory.CreateDirectory(Path.GetDirectoryName(target))
+                File.Copy(f, target)
+            Next
+            Environment.CurrentDirectory = machine
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Environment.CurrentDirectory = folder
+            Directory.Delete(machine, True)
+        End Sub
+    End Class
 
     ''' <summary>Ends of a curve in mm, rounded.</summary>
-    Private Shared Function Ends(ByVal c As Curve) As Double()
+    Friend Shared Function Ends(ByVal c As Curve) As Double()
         Return {c.GetEndPoint(0), c.GetEndPoint(1)}.SelectMany(Function(p) {p.X, p.Y, p.Z}).Select(Function(v) Math.Round(v * 304.8, 6)).ToArray()
     End Function
 
@@ -148,9 +158,7 @@ Public Class RebarConversionTests
     ''' ends without error, the closing log question its only message. Gives the document.
     ''' </summary>
     Private Shared Function ConvertJob(ByVal optionLines As Integer(), ByVal area As Integer(), ByVal writeFiles As Action, ByVal ParamArray polygons As Action(Of BinaryWriter)()) As Document
-        Dim folder As String = Environment.CurrentDirectory
-        Dim machine As String = InstallRevitLibrary()
-        Try
+        Using New RevitMachine()
             Using job As New ConversionTests()
                 Dim doc As Document = ConversionTests.NewDocument()
                 For k As Integer = 0 To 5
@@ -167,10 +175,7 @@ Public Class RebarConversionTests
                 Assert.Single(job.messages)     ' the closing log question only
                 Return doc
             End Using
-        Finally
-            Environment.CurrentDirectory = folder
-            Directory.Delete(machine, True)
-        End Try
+        End Using
     End Function
 
     ''' <summary>

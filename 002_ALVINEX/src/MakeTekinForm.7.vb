@@ -46,7 +46,7 @@ Partial Public Class MakeTekinForm
         Return result
     End Function
     ''' <summary>
-    ''' Pile counterpart of PlaceKisRebars, gated by the Aba and H_A options and passing isKiso
+    ''' Pile counterpart of PlaceKisRebars, gated by the Kui and H_A options and passing isKiso
     ''' False.
     ''' </summary>
     Private Function PlaceKuiRebars(ByVal index As Long) As Boolean
@@ -62,7 +62,7 @@ Partial Public Class MakeTekinForm
         hy = SIRCADdata.Detail3DArrayNew_Kui(index).Hy
         hz = SIRCADdata.Detail3DArrayNew_Kui(index).Hz
         If SIRCADdata.Detail3DArrayNew_Kui(index).TekNum > 0 Then
-            If SIRCADdata.Chk_RebarAba Or SIRCADdata.Chk_RebarH_A Then
+            If SIRCADdata.Chk_RebarKui Or SIRCADdata.Chk_RebarH_A Then
                 Me.GuageLbl2.Text = ""
                 Me.GuageLbl2.Visible = True
                 Me.GuageLbl2.Text = EncodedStringTable.DecodeText185

@@ -202,6 +202,9 @@ Namespace Autodesk.Revit.DB.Structure
             If rebarShape Is Nothing Then Throw New ArgumentNullException(NameOf(rebarShape))
             Dim r = Make(doc, barType, host)
             r.Data("ShapeId") = rebarShape.IdValue
+            For Each kv In rebarShape.Slots.Where(Function(x) x.Key.StartsWith("N:"))    ' the shape's parameters, on the bar
+                r.Slots(kv.Key) = kv.Value.Clone()
+            Next
             r.Data("Origin") = origin
             r.Data("DirX") = xVec
             r.Data("DirY") = yVec

@@ -8,7 +8,8 @@
 '              structural material (optional): Steel or Concrete.
 '   FAMILY     TAB <param> TAB <param> ...        parameters of the Family element itself
 '   INSTANCE   TAB <param> ...                    parameters, with their defaults, that every instance gets
-'   TYPE       TAB <type name> TAB <param> ...    one FamilySymbol (family type) with its type parameters
+'   TYPE       TAB <type name> TAB <param> ...    one FamilySymbol (family type) with its type parameters; in a
+'                                                 Structural Rebar family (-2009000, a rebar shape family) its RebarShape
 '   <param>    <name>[:<spec>]=<value>; spec: Length (value in millimetres, kept in feet), Number, Integer,
 '              YesNo (0 or 1) or Text. Without a spec an integer value is Integer, another number Number,
 '              anything else Text.
@@ -47,7 +48,7 @@ Namespace Autodesk.Revit.DB
                     Case "INSTANCE" : AddParams(fam, f.Skip(1), "I:")
                     Case "TYPE"
                         If f.Length < 2 OrElse f(1) = "" Then Throw New ArgumentException("TYPE without a name in " & path)
-                        Dim s As New FamilySymbol
+                        Dim s As ElementType = If(cat = -2009000, DirectCast(New RebarShape, ElementType), New FamilySymbol)
                         s.Data("Name") = f(1)
                         s.Data("Cat") = cat
                         s.Data("FamilyId") = fam.IdValue

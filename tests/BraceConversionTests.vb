@@ -109,7 +109,7 @@ Public Class BraceConversionTests
             ' The type: the level name less the strip text of the member settings ("1FL" gives "1"), then the mark.
             Assert.Equal("1V1", brace.Symbol.Name)
             Dim curve As Curve = DirectCast(brace.Location, LocationCurve).Curve
-            Assert.Equal({-6000.0, -5000, 0, 0, -5000, 3500}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
+            Assert.Equal({-6000.0, -5000, 0, 0, -5000, 3500}, ConversionTests.Ends(curve))
             Assert.Equal({"1FL", "1FL", "2FL"}, {BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, BuiltInParameter.SCHEDULE_BASE_LEVEL_PARAM, BuiltInParameter.SCHEDULE_TOP_LEVEL_PARAM}.Select(Function(p) DirectCast(doc.GetElement(brace.Parameter(p).AsElementId()), Level).Name))
             Dim sizes As String() = {EncodedStringTable.Decode15608_4(), EncodedStringTable.Decode4336_4(), EncodedStringTable.Decode14438_4(), EncodedStringTable.Decode7980_4(), EncodedStringTable.Decode21606_4()}
             Assert.Equal({200.0, 100, 5.5, 8, 0.5}, sizes.Select(Function(n) Math.Round(brace.Symbol.LookupParameter(n).AsDouble() * 304.8, 6)))
@@ -150,7 +150,7 @@ Public Class BraceConversionTests
             Assert.Equal("2H1" & EncodedStringTable.DecodeAt94Len2(), brace.Symbol.Name)
             ' X1/Y1 to X2/Y2 less the origin X2/Y2, at the elevation of 2FL (its offsets 3500 - 3500 are 0).
             Dim curve As Curve = DirectCast(brace.Location, LocationCurve).Curve
-            Assert.Equal({-6000.0, -5000, 3500, 0, 0, 3500}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
+            Assert.Equal({-6000.0, -5000, 3500, 0, 0, 3500}, ConversionTests.Ends(curve))
             Assert.Equal("2FL", DirectCast(doc.GetElement(brace.Parameter(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM).AsElementId()), Level).Name)
             Dim sizes As String() = {EncodedStringTable.Decode15608_4(), EncodedStringTable.Decode4336_4(), EncodedStringTable.Decode14438_4(), EncodedStringTable.Decode7980_4(), EncodedStringTable.Decode21606_4()}
             Assert.Equal({22.0, 0, 0, 0, 0.5}, sizes.Select(Function(n) Math.Round(brace.Symbol.LookupParameter(n).AsDouble() * 304.8, 6)))

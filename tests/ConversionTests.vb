@@ -125,35 +125,41 @@ Public Class ConversionTests
         w.Write(Encoding.ASCII.GetBytes(text))
     End Sub
 
-    ''' <summary>
-    ''' The grid and level file (layout in SIRCADReadKEI): 2 x 2 spans, two storeys (three levels
-    ''' 1FL, 2FL, RFL), the ground 150 below 1FL.
-    ''' </summary>
     ''' <summary>Bytes of a fixed-length text field of the job files, padded with spaces.</summary>
     Friend Shared Function Field(ByVal text As String, ByVal length As Integer) As Byte()
         Return Encoding.ASCII.GetBytes(text.PadRight(length))
     End Function
 
-    Friend Shared Sub WriteGridFile(ByVal fileName As String, Optional ByVal positions As Double() = Nothing)
+    ''' <summary>
+    ''' The grid and level file (layout in SIRCADReadKEI), the ground 150 below the first level: by
+    ''' default 2 x 2 spans, two storeys (three levels 1FL, 2FL, RFL); else the given counts (Type,
+    ''' Xspan, Yspan, Zkai1 above ground, Zkai2 basement, Zkai3 penthouse, KKAI), positions and names.
+    ''' </summary>
+    Friend Shared Sub WriteGridFile(ByVal fileName As String, Optional ByVal positions As Double() = Nothing, Optional ByVal counts As Short() = Nothing, Optional ByVal names As String() = Nothing)
+        names = If(names, {"X1", "X2", "X3", "Y1", "Y2", "Y3", "1FL", "2FL", "RFL"})
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))
-            ' Type, Xspan, Yspan, Zkai1 (above ground), Zkai2 (basement), Zkai3 (penthouse), KKAI
-            For Each v As Short In {1S, 2S, 2S, 2S, 0S, 0S, 1S}
+            For Each v As Short In If(counts, {1S, 2S, 2S, 2S, 0S, 0S, 1S})
                 w.Write(v)
             Next
             w.Write(-150L)  ' GL
             w.Write(0S)     ' NearL
-            For i As Short = 1 To 3 + 3 + 3
+            For i As Short = 1 To CShort(names.Length)
                 w.Write(i)  ' span name codes
             Next
             For Each v As Double In If(positions, {0, 6000, 12000, 0, 5000, 10000, 0, 3500, 7000})
                 w.Write(v)
             Next
-            For Each name As String In {"X1", "X2", "X3", "Y1", "Y2", "Y3", "1FL", "2FL", "RFL"}
+            For Each name As String In names
                 WriteText(w, name)
             Next
         End Using
     End Sub
+
+    ''' <summary>Ends of a curve in mm, rounded.</summary>
+    Friend Shared Function Ends(ByVal c As Curve) As Double()
+        Return {c.GetEndPoint(0), c.GetEndPoint(1)}.SelectMany(Function(p) {p.X, p.Y, p.Z}).Select(Function(v) Math.Round(v * 304.8, 6)).ToArray()
+    End Function
 
     ''' <summary>
     ''' A point file (text, read with the section files): the count of marks (1), the mark, then

@@ -82,18 +82,6 @@ Public Class DifferenceConversionTests
     End Sub
 
     ''' <summary>
-    ''' An RC column C1 (LineID 2102, section record 1) as in MemberConversionTests: 500 x 500
-    ''' around (x, 5000) on grid line Y2, from Z 0 to <paramref name="top"/> (storey 1FL-2FL).
-    ''' </summary>
-    Private Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal top As Double) As Action(Of BinaryWriter)
-        Dim corners As New List(Of Double())
-        For Each z As Double In {0, top}
-            corners.AddRange({New Double() {x - 250, 4750, z}, New Double() {x + 250, 4750, z}, New Double() {x + 250, 5250, z}, New Double() {x - 250, 5250, z}})
-        Next
-        Return ConversionTests.Polygon(2102S, EncodedStringTable.buh(), haiRec, "", 1, "C1", {x, 5000, 0}, {x, 5000, top}, corners)
-    End Function
-
-    ''' <summary>
     ''' The job's files: the grid file with the given positions (X1..X3, Y1..Y3, 1FL..RFL), the RC
     ''' member, point and section files, and the columns on line Y2 at storey 1 (member records
     ''' (3 x 3) x 1 + 3 x 1 + i for grid point Xi/Y2, ScadTool.AIndToriz).
@@ -137,7 +125,7 @@ Public Class DifferenceConversionTests
         job.yesTexts.Add(EncodedStringTable.ConvertConfirmMessage())
         Dim doc As Document = ConversionTests.NewDocument()
 
-        WriteJob(Nothing, ColumnPolygon(13, 0, 3500), ColumnPolygon(14, 6000, 3500))
+        WriteJob(Nothing, MemberConversionTests.ColumnPolygon(13, 0, 5000, 3500), MemberConversionTests.ColumnPolygon(14, 6000, 5000, 3500))
         Assert.True(DoSIRCAD.Convert_SircadData(jobPath, 0))
         Assert.Empty(job.errors)
         Dim first As List(Of FamilyInstance) = Columns(doc)
@@ -157,7 +145,7 @@ Public Class DifferenceConversionTests
         End Using
         Assert.Equal(DoSIRCAD.ConvertModeEnum.Difference, DoSIRCAD.ConvertMode)
         difference = True
-        WriteJob({0, 6000, 13000, 0, 5000, 10000, 0, 4000, 7000}, ColumnPolygon(14, 6000, 4000), ColumnPolygon(15, 13000, 4000))
+        WriteJob({0, 6000, 13000, 0, 5000, 10000, 0, 4000, 7000}, MemberConversionTests.ColumnPolygon(14, 6000, 5000, 4000), MemberConversionTests.ColumnPolygon(15, 13000, 5000, 4000))
         Assert.True(DoSIRCAD.Convert_SircadData(jobPath, 0))
 
         Assert.Empty(job.errors)

@@ -82,7 +82,7 @@ Public Class FoundationRebarTests
 
                 ' The document origin is X2/Y2, the job's (6000, 5000).
                 Dim bar As Curve = Assert.Single(bars(0).GetCenterlineCurves(False, True, True, MultiplanarOption.IncludeOnlyPlanarCurves, 0))
-                Assert.Equal({-900.0, 0, -1400, 900, 0, -1400}, RebarConversionTests.Ends(bar))
+                Assert.Equal({-900.0, 0, -1400, 900, 0, -1400}, ConversionTests.Ends(bar))
                 Assert.Equal(1, bars(0).NumberOfBarPositions)
 
                 Assert.Equal({405.5, 811}, {EncodedStringTable.DecodeText189(), EncodedStringTable.DecodeText190()}.Select(Function(p) Math.Round(bars(1).LookupParameter(p).AsDouble() * 304.8, 6)))

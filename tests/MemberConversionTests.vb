@@ -15,27 +15,42 @@ Public Class MemberConversionTests
 
 #Region "Job files"
     ''' <summary>
-    ''' An RC column (LineID 2102, the RC member file): section record 1, mark C1, 500 x 500
-    ''' around the job position (x, y), from Z 0 to 3500 (storey 1FL-2FL).
+    ''' A column (of the given member kind and member file): section record 1, mark C1, a box
+    ''' 2 halfX by 2 halfY around the job position (x, y), from Z 0 to <paramref name="top"/>.
     ''' </summary>
-    Friend Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double) As Action(Of BinaryWriter)
+    Friend Shared Function ColumnPolygon(ByVal lineId As Short, ByVal haiFile As String, ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double,
+                                         ByVal halfX As Double, ByVal halfY As Double, Optional ByVal top As Double = 3500) As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
-        For Each z As Double In {0, 3500}
-            corners.AddRange({New Double() {x - 250, y - 250, z}, New Double() {x + 250, y - 250, z}, New Double() {x + 250, y + 250, z}, New Double() {x - 250, y + 250, z}})
+        For Each z As Double In {0, top}
+            corners.AddRange({New Double() {x - halfX, y - halfY, z}, New Double() {x + halfX, y - halfY, z}, New Double() {x + halfX, y + halfY, z}, New Double() {x - halfX, y + halfY, z}})
         Next
-        Return ConversionTests.Polygon(2102S, EncodedStringTable.buh(), haiRec, "", 1, "C1", {x, y, 0}, {x, y, 3500}, corners)
+        Return ConversionTests.Polygon(lineId, haiFile, haiRec, "", 1, "C1", {x, y, 0}, {x, y, top}, corners)
     End Function
 
     ''' <summary>
-    ''' An RC girder (LineID 2203, the girder member file, section file of the girders): record 1,
-    ''' mark G1, 300 x 700 along X at Y 5000 from X 0 to 6000, its top at Z 3500 (level 2FL).
+    ''' An RC column (LineID 2102, the RC member file): 500 x 500 around the job position (x, y),
+    ''' from Z 0 to <paramref name="top"/> (storey 1FL-2FL).
     ''' </summary>
-    Friend Shared Function GirderPolygon(ByVal haiRec As Integer) As Action(Of BinaryWriter)
+    Friend Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double, Optional ByVal top As Double = 3500) As Action(Of BinaryWriter)
+        Return ColumnPolygon(2102S, EncodedStringTable.buh(), haiRec, x, y, 250, 250, top)
+    End Function
+
+    ''' <summary>
+    ''' A girder (of the given member kind, member file and section file): record 1, mark G1,
+    ''' 2 halfWidth wide and <paramref name="depth"/> deep along X at Y 5000 from X 0 to 6000, its
+    ''' top at Z 3500 (level 2FL).
+    ''' </summary>
+    Friend Shared Function GirderPolygon(ByVal lineId As Short, ByVal haiFile As String, ByVal haiRec As Integer, ByVal staFile As String, ByVal halfWidth As Double, ByVal depth As Double) As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each x As Double In {0, 6000}
-            corners.AddRange({New Double() {x, 4850, 2800}, New Double() {x, 5150, 2800}, New Double() {x, 5150, 3500}, New Double() {x, 4850, 3500}})
+            corners.AddRange({New Double() {x, 5000 - halfWidth, 3500 - depth}, New Double() {x, 5000 + halfWidth, 3500 - depth}, New Double() {x, 5000 + halfWidth, 3500}, New Double() {x, 5000 - halfWidth, 3500}})
         Next
-        Return ConversionTests.Polygon(2203S, EncodedStringTable.Decode18418_12(), haiRec, EncodedStringTable.Decode28504_12(), 1, "G1", {0, 5000, 3500}, {6000, 5000, 3500}, corners)
+        Return ConversionTests.Polygon(lineId, haiFile, haiRec, staFile, 1, "G1", {0, 5000, 3500}, {6000, 5000, 3500}, corners)
+    End Function
+
+    ''' <summary>An RC girder (LineID 2203, the girder member file, section file of the girders), 300 x 700.</summary>
+    Friend Shared Function GirderPolygon(ByVal haiRec As Integer) As Action(Of BinaryWriter)
+        Return GirderPolygon(2203S, EncodedStringTable.Decode18418_12(), haiRec, EncodedStringTable.Decode28504_12(), 150, 700)
     End Function
 
     ''' <summary>
@@ -65,14 +80,15 @@ Public Class MemberConversionTests
     End Sub
 
     ''' <summary>
-    ''' The girder member file (layout in SIRCADReadHAI.Access3RGhai): 128-byte records, four
-    ''' layers of 24 (ScadTool.GhiRec), all blank but the girder's: mark G1, from grid point
+    ''' The girder member file (layout in SIRCADReadHAI.Access3RGhai, and Access3SGhai for steel,
+    ''' whose mark field is followed by Osae: <paramref name="markLength"/> 33): 128-byte records,
+    ''' four layers of 24 (ScadTool.GhiRec), all blank but the girder's: mark G1, from grid point
     ''' X1/Y2 to X2/Y2.
     ''' </summary>
-    Friend Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer)
+    Friend Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer, Optional ByVal markLength As Integer = 32)
         Dim data(4 * 24 * 128 - 1) As Byte
         Dim at As Integer = (haiRec - 1) * 128
-        ConversionTests.Field("G1", 32).CopyTo(data, at)        ' FUGO, then YORIT, YORIS, LSUIHEI, RSUIHEI, Level, STLCR
+        ConversionTests.Field("G1", markLength).CopyTo(data, at)    ' FUGO, then YORIT, YORIS, LSUIHEI, RSUIHEI, Level, STLCR
         BitConverter.GetBytes(1S).CopyTo(data, at + 50)     ' STX
         BitConverter.GetBytes(2S).CopyTo(data, at + 52)     ' STY (ENLCR between)
         BitConverter.GetBytes(2S).CopyTo(data, at + 55)     ' ENX
@@ -98,7 +114,7 @@ Public Class MemberConversionTests
     End Sub
 
     ''' <summary>The level an element parameter points at.</summary>
-    Private Shared Function LevelName(ByVal doc As Document, ByVal e As Element, ByVal p As BuiltInParameter) As String
+    Friend Shared Function LevelName(ByVal doc As Document, ByVal e As Element, ByVal p As BuiltInParameter) As String
         Return DirectCast(doc.GetElement(e.Parameter(p).AsElementId()), Level).Name
     End Function
 #End Region
@@ -166,7 +182,7 @@ Public Class MemberConversionTests
             ' The type: storey "2" and the mark; the default axis name of a solid without shape code adds no suffix.
             Assert.Equal("2G1", girder.Symbol.Name)
             Dim curve As Curve = DirectCast(girder.Location, LocationCurve).Curve
-            Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
+            Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, ConversionTests.Ends(curve))
             Assert.Equal({300.0, 700}, {EncodedStringTable.DecodeAt94Len2(), EncodedStringTable.DecodeDefaultMark()}.Select(Function(n) Math.Round(girder.Symbol.LookupParameter(n).AsDouble() * 304.8, 6)))
         End Using
     End Sub

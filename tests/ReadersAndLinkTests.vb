@@ -75,24 +75,8 @@ Public Class ReadersAndLinkTests
 
     ''' <summary>3 x 2 spans, one storey and a penthouse (three levels), the ground 150 below the first.</summary>
     Private Shared Sub WriteGridFile(ByVal fileName As String)
-        Using w As New BinaryWriter(File.Create(fileName))
-            w.Write(Encoding.ASCII.GetBytes("SAMPLE    "))
-            ' Type, Xspan, Yspan, Zkai1 (above ground), Zkai2 (basement), Zkai3 (penthouse), KKAI
-            For Each v As Short In {1S, 3S, 2S, 1S, 0S, 1S, 1S}
-                w.Write(v)
-            Next
-            w.Write(-150L)  ' GL
-            w.Write(0S)     ' NearL
-            For i As Short = 1 To 4 + 3 + 3
-                w.Write(i)  ' span name codes
-            Next
-            For Each v As Double In {0, 6000, 12000, 18000, 0, 7000, 14000, 0, 4000, 7000}
-                w.Write(v)
-            Next
-            For Each name As String In {"X1", "X2", "X3", "X4", "Y1", "Y2", "Y3", "1FL", "RFL", "PHRFL"}
-                ConversionTests.WriteText(w, name)
-            Next
-        End Using
+        ConversionTests.WriteGridFile(fileName, {0, 6000, 12000, 18000, 0, 7000, 14000, 0, 4000, 7000}, {1S, 3S, 2S, 1S, 0S, 1S, 1S},
+                                      {"X1", "X2", "X3", "X4", "Y1", "Y2", "Y3", "1FL", "RFL", "PHRFL"})
     End Sub
 
     ''' <summary>

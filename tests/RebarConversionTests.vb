@@ -141,14 +141,9 @@ Public Class RebarConversionTests
         End Sub
     End Class
 
-    ''' <summary>Ends of a curve in mm, rounded.</summary>
-    Friend Shared Function Ends(ByVal c As Curve) As Double()
-        Return {c.GetEndPoint(0), c.GetEndPoint(1)}.SelectMany(Function(p) {p.X, p.Y, p.Z}).Select(Function(v) Math.Round(v * 304.8, 6)).ToArray()
-    End Function
-
     ''' <summary>Ends of the curves of one bar of a set, in mm.</summary>
     Private Shared Function Centreline(ByVal bar As Rebar, ByVal index As Integer) As Double()
-        Return bar.GetCenterlineCurves(False, True, True, MultiplanarOption.IncludeOnlyPlanarCurves, index).SelectMany(AddressOf Ends).ToArray()
+        Return bar.GetCenterlineCurves(False, True, True, MultiplanarOption.IncludeOnlyPlanarCurves, index).SelectMany(AddressOf ConversionTests.Ends).ToArray()
     End Function
 
     ''' <summary>

@@ -192,7 +192,7 @@ Public Class SlabWallConversionTests
             Assert.Equal("1W1", wall.WallType.Name)
             Assert.Equal(200.0, Math.Round(wall.WallType.GetCompoundStructure().GetLayerWidth(0) * 304.8, 6))
             Dim curve As Curve = DirectCast(wall.Location, LocationCurve).Curve
-            Assert.Equal({-6000.0, 0, 0, 0, 0, 0}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
+            Assert.Equal({-6000.0, 0, 0, 0, 0, 0}, ConversionTests.Ends(curve))
             Assert.Equal("1FL", DirectCast(doc.GetElement(wall.Parameter(BuiltInParameter.WALL_BASE_CONSTRAINT).AsElementId()), Level).Name)
             Assert.Equal("2FL", DirectCast(doc.GetElement(wall.Parameter(BuiltInParameter.WALL_HEIGHT_TYPE).AsElementId()), Level).Name)
             Assert.Equal(0.0, Math.Round(wall.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble() * 304.8, 6))

@@ -12,43 +12,14 @@ Imports Autodesk.Revit.DB
 Public Class SteelConversionTests
 
     ''' <summary>
-    ''' A steel column (LineID 3002, the steel column member file): section record 1, mark C1, the
-    ''' outline of an H 400 deep (X) and 300 wide (Y) around the job position (x, y), from Z 0 to
-    ''' 3500, as one solid (CalculateCentroid takes all solids when there are fewer than the H's three).
+    ''' A steel column (LineID 3002, the steel column member file): the outline of an H 400 deep (X)
+    ''' and 300 wide (Y) around the job position (x, y), as one solid (CalculateCentroid takes all
+    ''' solids when there are fewer than the H's three). The steel girder (LineID 3103, the SGHAI
+    ''' member file, section file of the steel girders) is an H 400 deep and 200 wide.
     ''' </summary>
-    Private Shared Function ColumnPolygon(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double) As Action(Of BinaryWriter)
-        Dim corners As New List(Of Double())
-        For Each z As Double In {0, 3500}
-            corners.AddRange({New Double() {x - 200, y - 150, z}, New Double() {x + 200, y - 150, z}, New Double() {x + 200, y + 150, z}, New Double() {x - 200, y + 150, z}})
-        Next
-        Return ConversionTests.Polygon(3002S, EncodedStringTable.bxt(), haiRec, "", 1, "C1", {x, y, 0}, {x, y, 3500}, corners)
+    Private Shared Function SteelColumn(ByVal haiRec As Integer, ByVal x As Double, ByVal y As Double) As Action(Of BinaryWriter)
+        Return MemberConversionTests.ColumnPolygon(3002S, EncodedStringTable.bxt(), haiRec, x, y, 200, 150)
     End Function
-
-    ''' <summary>
-    ''' A steel girder (LineID 3103, the SGHAI member file, section file of the steel girders):
-    ''' record 1, mark G1, an H 400 deep and 200 wide along X at Y 5000 from X 0 to 6000, its top
-    ''' at Z 3500 (level 2FL).
-    ''' </summary>
-    Private Shared Function GirderPolygon(ByVal haiRec As Integer) As Action(Of BinaryWriter)
-        Dim corners As New List(Of Double())
-        For Each x As Double In {0, 6000}
-            corners.AddRange({New Double() {x, 4900, 3100}, New Double() {x, 5100, 3100}, New Double() {x, 5100, 3500}, New Double() {x, 4900, 3500}})
-        Next
-        Return ConversionTests.Polygon(3103S, FNAME.FA_SGHAI_DAT, haiRec, ScadGlobal.HIYSta, 1, "G1", {0, 5000, 3500}, {6000, 5000, 3500}, corners)
-    End Function
-
-    ''' <summary>
-    ''' The steel column member file (layout in SIRCADReadHAI.Access3SChai): one 96-byte record per
-    ''' grid point and storey, blank but the columns', which hold the mark C1 (TKai 0: up to the
-    ''' next level).
-    ''' </summary>
-    Private Shared Sub WriteColumnMemberFile(ByVal fileName As String, ByVal ParamArray haiRecs As Integer())
-        Dim data(3 * 3 * 3 * 96 - 1) As Byte
-        For Each haiRec As Integer In haiRecs
-            ConversionTests.Field("C1", 32).CopyTo(data, (haiRec - 1) * 96)
-        Next
-        File.WriteAllBytes(fileName, data)
-    End Sub
 
     ''' <summary>
     ''' The steel column point file (text: count, marks, one section record per mark and storey)
@@ -78,22 +49,6 @@ Public Class SteelConversionTests
     End Sub
 
     ''' <summary>
-    ''' The steel girder member file (layout in SIRCADReadHAI.Access3SGhai): 128-byte records, four
-    ''' layers of 24 (ScadTool.GhiRec), blank but the girder's: mark G1, from grid point X1/Y2 to
-    ''' X2/Y2.
-    ''' </summary>
-    Private Shared Sub WriteGirderMemberFile(ByVal fileName As String, ByVal haiRec As Integer)
-        Dim data(4 * 24 * 128 - 1) As Byte
-        Dim at As Integer = (haiRec - 1) * 128
-        ConversionTests.Field("G1", 33).CopyTo(data, at)        ' FUGO, Osae, then YORI, LSUIHEI, RSUIHEI, Level, STLCR
-        BitConverter.GetBytes(1S).CopyTo(data, at + 50)     ' STX
-        BitConverter.GetBytes(2S).CopyTo(data, at + 52)     ' STY (ENLCR between)
-        BitConverter.GetBytes(2S).CopyTo(data, at + 55)     ' ENX
-        BitConverter.GetBytes(2S).CopyTo(data, at + 57)     ' ENY
-        File.WriteAllBytes(fileName, data)
-    End Sub
-
-    ''' <summary>
     ''' The steel girder point file (count, marks, one section record per mark and level 1 to 3)
     ''' and section file (layout in SIRCADReadSTA.Access3SGsta): record 1, G1, H-400x200x8x13 at
     ''' both ends and in the middle, no end lengths.
@@ -114,11 +69,6 @@ Public Class SteelConversionTests
         File.WriteAllBytes(sectionFile, data)
     End Sub
 
-    ''' <summary>The level an element parameter points at.</summary>
-    Private Shared Function LevelName(ByVal doc As Document, ByVal e As Element, ByVal p As BuiltInParameter) As String
-        Return DirectCast(doc.GetElement(e.Parameter(p).AsElementId()), Level).Name
-    End Function
-
     ''' <summary>
     ''' With the steel column and steel girder options (lines 14 and 18) the member pass makes two
     ''' H columns at X1/Y2 and X2/Y2 from 1FL to 2FL and the H girder between them on 2FL.
@@ -129,11 +79,12 @@ Public Class SteelConversionTests
             ' Column records of X1/Y2 and X2/Y2 at storey 1 (ScadTool.AIndToriz): 9 + 3 + 1 and 9 + 3 + 2.
             ' Girder record of span X1-X2 on grid line Y2, level 2 (ScadTool.GhiRec): 24 x 2 + 1 + 4 x 1 + 1.
             job.ReadJob({14, 18}, Sub()
-                                       WriteColumnMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt19724Len16()), 13, 14)
+                                       MemberConversionTests.WriteColumnMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt19724Len16()), 13, 14)
                                        WriteColumnSectionFiles(DataIO.ReadIn(EncodedStringTable.ScPointKey0()), DataIO.ReadIn(EncodedStringTable.ScStaKey0()))
-                                       WriteGirderMemberFile(DataIO.ReadIn(FNAME.FA_SGHAI_DAT), 54)
+                                       MemberConversionTests.WriteGirderMemberFile(DataIO.ReadIn(FNAME.FA_SGHAI_DAT), 54, 33)
                                        WriteGirderSectionFiles(DataIO.ReadIn(EncodedStringTable.SgPointKey0()), DataIO.ReadIn(EncodedStringTable.SgStaKey0()))
-                                   End Sub, ColumnPolygon(13, 0, 5000), ColumnPolygon(14, 6000, 5000), GirderPolygon(54))
+                                   End Sub, SteelColumn(13, 0, 5000), SteelColumn(14, 6000, 5000),
+                                         MemberConversionTests.GirderPolygon(3103S, FNAME.FA_SGHAI_DAT, 54, ScadGlobal.HIYSta, 100, 400))
             Assert.True(ConvertSIRCADSettingData.SChaiFlag)
             Assert.True(ConvertSIRCADSettingData.SGhaiFlag)
             Assert.Equal("C1", SIRCADdata.SChai(2, 2, 1).FUGO)
@@ -153,8 +104,8 @@ Public Class SteelConversionTests
                 ' The H family chosen by the head pattern and the X shape code; the type: storey "1", then the mark.
                 Assert.Equal("鉄骨柱(H形)_H形断面_S", column.Symbol.Family.Name)
                 Assert.Equal("1C1", column.Symbol.Name)
-                Assert.Equal("1FL", LevelName(doc, column, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM))
-                Assert.Equal("2FL", LevelName(doc, column, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM))
+                Assert.Equal("1FL", MemberConversionTests.LevelName(doc, column, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM))
+                Assert.Equal("2FL", MemberConversionTests.LevelName(doc, column, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM))
             Next
             ' X1/Y2 and X2/Y2, less the origin X2/Y2.
             Assert.Equal({-6000.0, 0, 0, 0}, columns.SelectMany(Function(c) {DirectCast(c.Location, LocationPoint).Point.X, DirectCast(c.Location, LocationPoint).Point.Y}).Select(Function(v) Math.Round(v * 304.8, 6)))
@@ -166,9 +117,9 @@ Public Class SteelConversionTests
             Assert.Equal("標準ファミリ_H形", girder.Symbol.Family.Name)
             ' The type: storey "2" and the mark; a level girder's slope text adds no suffix.
             Assert.Equal("2G1", girder.Symbol.Name)
-            Assert.Equal("2FL", LevelName(doc, girder, BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM))
+            Assert.Equal("2FL", MemberConversionTests.LevelName(doc, girder, BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM))
             Dim curve As Curve = DirectCast(girder.Location, LocationCurve).Curve
-            Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, {curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z}.Select(Function(v) Math.Round(v * 304.8, 6)))
+            Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, ConversionTests.Ends(curve))
             Assert.Equal({400.0, 200, 8, 13}, sizes(girder.Symbol, {"H", "B", "tw", "tf"}))
         End Using
     End Sub

@@ -21,17 +21,7 @@ Partial Public Class MakeTekinForm
                                              ByVal x As Integer, ByVal y As Integer, ByVal z As Integer, ByVal o As Integer) As Boolean
         Dim detail As ScadPolyStructure.srDetail3D2Structure = SIRCADdata.Detail3DArrayNew_Gir(CInt(girderIndex))
 
-        ' The first entry with a host id whose start and end indices equal the detail's.
-        Dim infoIndex As Integer = 0
-        For j As Integer = 1 To SIRCADdata.GirInfoForRebarN
-            With SIRCADdata.GirInfoForRebar(j)
-                If .Eid IsNot Nothing AndAlso .STX = detail.StX AndAlso .STY = detail.StY AndAlso .STZ = detail.StZ AndAlso
-                   .ENX = detail.EnX AndAlso .ENY = detail.EnY AndAlso .ENZ = detail.EnZ Then
-                    infoIndex = j
-                    Exit For
-                End If
-            End With
-        Next
+        Dim infoIndex As Integer = FindHostEntry(SIRCADdata.GirInfoForRebar, SIRCADdata.GirInfoForRebarN, detail)
         If infoIndex = 0 Then Return False
         Dim info As ScadPolyStructure.Info_Rebar = SIRCADdata.GirInfoForRebar(infoIndex)
 
@@ -64,19 +54,24 @@ Partial Public Class MakeTekinForm
     Private Function CreateDetailRebars(ByVal uiApp As UIApplication, ByVal doc As Document, ByVal detailIndex As Long,
                                         ByVal hx As Integer, ByVal hy As Integer, ByVal hz As Integer) As Boolean
         Dim detail As ScadPolyStructure.srDetail3D2Structure = SIRCADdata.Detail3DArrayNew_Col(CInt(detailIndex))
-        Dim host As Element = Nothing
-        For j As Integer = 1 To SIRCADdata.ColInfoForRebarN
-            With SIRCADdata.ColInfoForRebar(j)
+        Dim infoIndex As Integer = FindHostEntry(SIRCADdata.ColInfoForRebar, SIRCADdata.ColInfoForRebarN, detail)
+        If infoIndex = 0 Then Return False
+
+        Return PlaceMainBars(uiApp, doc, detail, doc.GetElement(SIRCADdata.ColInfoForRebar(infoIndex).Eid), New XYZ(detail.XVec.X, detail.XVec.Y, detail.XVec.Z))
+    End Function
+
+    ''' <summary>
+    ''' Index (1 to count) of the first host entry with a host id whose start and end indices equal
+    ''' the detail's; 0 when none does.
+    ''' </summary>
+    Private Shared Function FindHostEntry(ByVal infos As ScadPolyStructure.Info_Rebar(), ByVal count As Integer, ByVal detail As ScadPolyStructure.srDetail3D2Structure) As Integer
+        For j As Integer = 1 To count
+            With infos(j)
                 If .Eid IsNot Nothing AndAlso .STX = detail.StX AndAlso .STY = detail.StY AndAlso .STZ = detail.StZ AndAlso
-                   .ENX = detail.EnX AndAlso .ENY = detail.EnY AndAlso .ENZ = detail.EnZ Then
-                    host = doc.GetElement(.Eid)
-                    Exit For
-                End If
+                   .ENX = detail.EnX AndAlso .ENY = detail.EnY AndAlso .ENZ = detail.EnZ Then Return j
             End With
         Next
-        If host Is Nothing Then Return False
-
-        Return PlaceMainBars(uiApp, doc, detail, host, New XYZ(detail.XVec.X, detail.XVec.Y, detail.XVec.Z))
+        Return 0
     End Function
 
     ''' <summary>

@@ -22,8 +22,6 @@ Public Class ConversionTests
     Friend ReadOnly yesTexts As New List(Of String)
     ''' <summary>Option lines that ReadJob sets to another value than 1 (line, value).</summary>
     Friend ReadOnly optionValues As New Dictionary(Of Integer, Double)
-    Private ReadOnly activated As New HashSet(Of Form)
-    Private ReadOnly results As New Dictionary(Of Form, DialogResult)
     Private WithEvents closer As Timer
 
     Public Sub New()
@@ -47,53 +45,22 @@ Public Class ConversionTests
     End Sub
 
     ''' <summary>
-    ''' Plays the window manager's and the user's part. Xvfb has no window manager, so a shown
-    ''' dialog is never activated: the add-in's forms (which work in Activated) are activated here,
-    ''' once each. Every message box is answered No (Yes when its message is one of yesTexts) and its text kept.
+    ''' Plays the user's part: every message box is answered No (Yes when its message is one of
+    ''' yesTexts) and its text kept. The window manager activates the add-in's forms, which work in
+    ''' Activated; a form whose work threw would wait for ever, so it is closed as a failed step.
     ''' </summary>
     Private Sub closer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles closer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.Visible AndAlso f.GetType().Assembly Is GetType(TALTANOR).Assembly AndAlso activated.Add(f) Then
-                AddHandler f.FormClosing, AddressOf KeepDialogResult
-                f.BeginInvoke(New Action(Of Form)(AddressOf Activate), f)
-            ElseIf f.GetType().Name.Contains("MessageBox") Then
+            If f.GetType().Name.Contains("MessageBox") Then
                 messages.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
                 Dim text As Object = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)
                 f.DialogResult = If(yesTexts.Contains(CStr(text)), DialogResult.Yes, DialogResult.No)
                 f.Close()
+            ElseIf errors.Count > 0 AndAlso f.GetType().Assembly Is GetType(TALTANOR).Assembly Then
+                f.Tag = ""
+                f.Close()
             End If
         Next
-    End Sub
-
-    ''' <summary>
-    ''' Raises the form's Activated (posted, so that the timer goes on ticking while the form
-    ''' works). A form whose work throws would wait for ever: it is closed as a failed step.
-    ''' </summary>
-    Private Sub Activate(ByVal f As Form)
-        Try
-            GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
-        Catch ex As Reflection.TargetInvocationException
-            errors.Add(ex.InnerException)
-            f.Tag = ""
-            f.DialogResult = DialogResult.Abort
-            f.Close()
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Mono's Form raises the closing events as soon as DialogResult is set on a modal form, and a
-    ''' cancelled close clears it again (.NET only sets it; the dialog loop closes later). The add-in's
-    ''' forms set their result while their FormClosing still cancels and close afterwards, so the
-    ''' result they set last is put back when the close goes through, as .NET would return it.
-    ''' </summary>
-    Private Sub KeepDialogResult(ByVal sender As Object, ByVal e As FormClosingEventArgs)
-        Dim f As Form = DirectCast(sender, Form)
-        If f.DialogResult <> DialogResult.None Then
-            results(f) = f.DialogResult
-        ElseIf Not e.Cancel AndAlso results.ContainsKey(f) Then
-            Dim field As Reflection.FieldInfo = GetType(Form).GetField("dialog_result", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            If field IsNot Nothing Then field.SetValue(f, results(f))
-        End If
     End Sub
 
 #Region "Job folder"

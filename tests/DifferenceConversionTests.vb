@@ -8,9 +8,9 @@ Imports Autodesk.Revit.DB
 ''' <summary>
 ''' The difference conversion of the Quavonia edition (SCNPCheck.QuavoniaFlag = 1): a first run of
 ''' DoSIRCAD.Convert_SircadData on a stand-in document, then a second one in difference mode
-''' (picked in Quavonia_MenuForm) on the same document with a changed job. The message boxes and
-''' the forms that work in Activated are driven by ConversionTests; the Quavonia dialogs, which
-''' wait for a button, are answered here.
+''' (picked in Quavonia_MenuForm) on the same document with a changed job. The message boxes are
+''' answered by ConversionTests (the window manager activates the forms that work in Activated);
+''' the Quavonia dialogs, which wait for a button, are answered here.
 ''' </summary>
 <Collection("AddinSharedState")>
 Public Class DifferenceConversionTests

@@ -19,21 +19,21 @@ Public Class DelRevitForm
             Me.Guage.Value = 0
             Me.Guage.Maximum = 0
             Me.GuageLbl.Text = ""
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Dim result As DialogResult = Windows.Forms.DialogResult.OK
 
             ' RevitData.RevitCommandData must be set before the form is shown. A False result
             ' turns the OK set above into Abort for the calling command.
             ProceedWithActivated = LoopByDLLFiles(RevitData.RevitCommandData)
 
             If (ProceedWithActivated = False) Then
-                Me.DialogResult = Windows.Forms.DialogResult.Abort
+                result = Windows.Forms.DialogResult.Abort
             End If
 
             Me.GuageLbl.Text = ""
 
-            ' Tag must be "" before Close, or FormClosing cancels the close.
+            ' Tag must be "" before the result ends the dialog, or FormClosing cancels the close.
             Me.Tag = ""
-            Me.Close()
+            Me.DialogResult = result
         End If
     End Sub
 

@@ -22,11 +22,11 @@ Public Class GetMaterialsForm
             GuageLbl.Text = ""
 
             '正常終了
-            Me.DialogResult = DialogResult.OK
+            Dim result As DialogResult = DialogResult.OK
             '実行
             If GetAllMaterialMap(RevitData.RevitCommandData) = False Then
                 '失敗
-                Me.DialogResult = DialogResult.Abort
+                result = DialogResult.Abort
             End If
             ' Runs whatever result the read step returned.
             CreateMissingMaterials(RevitData.RevitCommandData)
@@ -34,9 +34,9 @@ Public Class GetMaterialsForm
 
             '処理終了
             Me.Tag = ""
-            ' Tag must be "" before Close, because FormClosing cancels every close while Tag holds
-            ' anything else.
-            Me.Close()
+            ' Tag must be "" before the result ends the dialog, because FormClosing cancels every
+            ' close while Tag holds anything else.
+            Me.DialogResult = result
         End If
     End Sub
 

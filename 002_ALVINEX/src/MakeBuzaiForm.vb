@@ -316,16 +316,16 @@ Partial Public Class MakeBuzaiForm
             Me.GuageLbl2.Text = ""
 
             '配筋作成処理を起動
-            Me.DialogResult = DialogResult.OK
-            If ReadSettings() = False Then Me.DialogResult = DialogResult.Abort
+            Dim result As DialogResult = DialogResult.OK
+            If ReadSettings() = False Then result = DialogResult.Abort
 
             Me.GuageLbl2.Text = ""
             Me.GuageLbl.Text = ""
-            ' Tag must be empty before Close, because FormClosing cancels every close while Tag
-            ' holds text.
+            ' Tag must be empty before the result ends the dialog, because FormClosing cancels
+            ' every close while Tag holds text.
             Me.Tag = ""
 
-            Me.Close()
+            Me.DialogResult = result
         End If
     End Sub
 

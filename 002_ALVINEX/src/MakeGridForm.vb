@@ -434,18 +434,18 @@ Public Class MakeGridForm
             Guage.Maximum = 0
             GuageLbl.Text = ""
             ' Preset to OK so that only a False result from MakeGrids reports Abort.
-            Me.DialogResult = DialogResult.OK
+            Dim result As DialogResult = DialogResult.OK
             '
             '通芯を作る
             '
             If Not MakeGrids(RevitData.RevitCommandData) Then
-                Me.DialogResult = DialogResult.Abort
+                result = DialogResult.Abort
             End If
             GuageLbl.Text = ""
             ' Clearing the Tag first is needed, because FormClosing cancels every close while the
             ' Tag is non-empty.
             Me.Tag = ""
-            Me.Close()
+            Me.DialogResult = result
         End If
     End Sub
 

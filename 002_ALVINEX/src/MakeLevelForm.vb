@@ -35,18 +35,18 @@ Public Class MakeLevelForm
             Guage.Maximum = 0
             GuageLbl.Text = ""
 
-            DialogResult = Windows.Forms.DialogResult.OK
+            Dim result As DialogResult = Windows.Forms.DialogResult.OK
             If DoSIRCAD.ConvertMode = DoSIRCAD.ConvertModeEnum.Difference Then
-                If makeLevelDiff2824(RevitData.RevitCommandData) = False Then DialogResult = Windows.Forms.DialogResult.Abort
+                If makeLevelDiff2824(RevitData.RevitCommandData) = False Then result = Windows.Forms.DialogResult.Abort
             Else
-                If makeLevelNew2001(RevitData.RevitCommandData) = False Then DialogResult = Windows.Forms.DialogResult.Abort
+                If makeLevelNew2001(RevitData.RevitCommandData) = False Then result = Windows.Forms.DialogResult.Abort
             End If
 
             GuageLbl.Text = ""
-            ' Tag must be cleared before Close, because FormClosing cancels the close while Tag
-            ' holds any text.
+            ' Tag must be cleared before the result ends the dialog, because FormClosing cancels the
+            ' close while Tag holds any text.
             Me.Tag = ""
-            Me.Close()
+            DialogResult = result
         End If
 
     End Sub

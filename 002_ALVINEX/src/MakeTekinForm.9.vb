@@ -498,17 +498,17 @@ Partial Public Class MakeTekinForm
             GuageLbl2.Text = ""
 
             ' The result stays OK unless ConvertRebar reports failure. Tag must be cleared before
-            ' Close, or FormClosing cancels the close.
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            ' the result ends the dialog, or FormClosing cancels the close.
+            Dim result As DialogResult = Windows.Forms.DialogResult.OK
 
             If Not ConvertRebar(SIRCADdata.RebaCeaterMode) Then
-                Me.DialogResult = Windows.Forms.DialogResult.Abort
+                result = Windows.Forms.DialogResult.Abort
             End If
 
             GuageLbl2.Text = ""
             GuageLbl.Text = ""
             Me.Tag = ""
-            Me.Close()
+            Me.DialogResult = result
         End If
 
 

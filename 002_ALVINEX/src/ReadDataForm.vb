@@ -13,6 +13,7 @@ Public Class ReadDataForm
 
     'CHECK ID:1-A
     Private Sub ReadDataForm_Activated(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Activated
+        Dim result As System.Windows.Forms.DialogResult = DialogResult
         'CHECK ID:1-B
         If (Tag.ToString() = EncodedStringTable.DecodeText008()) Then
             ' Activated fires again whenever the form regains focus, for example after a message
@@ -27,17 +28,17 @@ Public Class ReadDataForm
             Guage.Maximum = 0
             GuageLbl.Text = ""
             'CHECK ID:1-D
-            DialogResult = System.Windows.Forms.DialogResult.OK
-            ' DialogResult stays OK only when every stage succeeds. Any failure, including a
+            result = System.Windows.Forms.DialogResult.OK
+            ' The result stays OK only when every stage succeeds. Any failure, including a
             ' caught exception, yields Abort.
             If ReadData() = False Then
-                DialogResult = System.Windows.Forms.DialogResult.Abort
+                result = System.Windows.Forms.DialogResult.Abort
             End If
         End If
-        ' This runs on every activation, so Tag is cleared before Close; otherwise FormClosing
-        ' would cancel the close.
+        ' This runs on every activation, so Tag is cleared before the result is set and Close;
+        ' otherwise FormClosing would cancel the close (and Mono would clear the result).
         GuageLbl.Text = ""
-        Tag = "" : Me.Close()
+        Tag = "" : DialogResult = result : Me.Close()
     End Sub
 
     'CHECK ID:2-A

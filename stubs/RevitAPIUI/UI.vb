@@ -12,6 +12,7 @@ Namespace Autodesk.Revit.UI
     Public Enum Result
         Succeeded = 0
         Cancelled = 1
+        Failed = -1
     End Enum
 
     Public Interface IExternalCommand

@@ -12,6 +12,19 @@ Imports Autodesk.Revit.ApplicationServices
 Module RevitHost
 
     Function Main(args As String()) As Integer
+        ' Revit is a native program: it runs an add-in where there is no managed entry assembly. So does this host,
+        ' in a second application domain, so that the add-in's My.Application.Info is the add-in itself.
+        Dim domain = AppDomain.CreateDomain("Revit")
+        domain.SetData("args", args)
+        domain.DoCallBack(AddressOf RunInDomain)
+        Return CInt(domain.GetData("result"))
+    End Function
+
+    Private Sub RunInDomain()
+        AppDomain.CurrentDomain.SetData("result", Run(DirectCast(AppDomain.CurrentDomain.GetData("args"), String())))
+    End Sub
+
+    Private Function Run(args As String()) As Integer
         If args.Length < 1 Then
             Console.WriteLine("usage: RevitHost <add-in assembly> [button name, text or command class] [document file]")
             Return 2
@@ -55,8 +68,15 @@ Module RevitHost
         Dim uiapp As New UIApplication(app) With {.ActiveUIDocument = New UIDocument(doc)}
         Dim message As String = ""
         Dim cmd = DirectCast(Activator.CreateInstance(cmdType), IExternalCommand)
-        Dim result = cmd.Execute(New ExternalCommandData(uiapp), message, New ElementSet())
-        Console.WriteLine(cmdType.FullName & ".Execute: " & result.ToString() & If(String.IsNullOrEmpty(message), "", ", message: " & message))
+        Dim result As Result
+        Try
+            result = cmd.Execute(New ExternalCommandData(uiapp), message, New ElementSet())
+            Console.WriteLine(cmdType.FullName & ".Execute: " & result.ToString() & If(String.IsNullOrEmpty(message), "", ", message: " & message))
+        Catch ex As Exception
+            ' As Revit does with a command that throws: the exception is reported and the command fails.
+            result = Result.Failed
+            Console.WriteLine(cmdType.FullName & ".Execute threw " & ex.ToString())
+        End Try
         PrintDocument(doc)
         If docFile IsNot Nothing Then doc.SaveAs(docFile) : Console.WriteLine("saved " & docFile)
         extApp.OnShutdown(uic)

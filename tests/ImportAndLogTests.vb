@@ -112,8 +112,9 @@ Public Class ImportAndLogTests
     End Sub
 
     ''' <summary>
-    ''' After a run LogForm shows Convertlog.Log.LogItem, and its save button writes the box's lines to
-    ''' the file chosen in the save dialog.
+    ''' After a run LogForm shows Convertlog.Log.LogItem in the box above its three labelled buttons,
+    ''' which keep their places when the user widens the form, and its save button writes the box's
+    ''' lines to the file chosen in the save dialog.
     ''' </summary>
     <Fact>
     Public Sub LogFormShowsTheRunsLogAndSavesIt()
@@ -127,6 +128,14 @@ Public Class ImportAndLogTests
             f.Show()
             Application.DoEvents()
             Assert.Equal(String.Join(EncodedStringTable.DecodeText213(), items), f.Tbox.Text)
+            Dim buttons As Button() = {f.Button1, f.Button2, f.Button3}
+            Assert.All(buttons, Sub(b) Assert.True(b.Top >= f.Tbox.Bottom AndAlso b.Text <> "", b.Name))
+            Assert.Equal(3, buttons.Select(Function(b) b.Text).Distinct().Count())
+            Assert.True(f.Button1.Right < f.Button2.Left AndAlso f.Button2.Right < f.Button3.Left)
+            Dim boxWidth As Integer = f.Tbox.Width
+            Dim closeGap As Integer = f.ClientSize.Width - f.Button3.Right
+            f.Width += 100
+            Assert.Equal({boxWidth + 100, closeGap}, {f.Tbox.Width, f.ClientSize.Width - f.Button3.Right})
 
             ' The user's part in Mono's save dialog: the file name typed, then its save button.
             Dim answer As New Timer With {.Interval = 100}

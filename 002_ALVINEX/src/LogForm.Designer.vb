@@ -35,6 +35,7 @@ Partial Class LogForm
         Me.Tbox.BackColor = System.Drawing.SystemColors.Window
         Me.Tbox.Name = Global.ALVINEX.My.Resources.LangTranslator.LogForm_Tbox_Name
         Me.Tbox.ReadOnly = True
+        Me.Tbox.WordWrap = False
         '
         'Button1
         '

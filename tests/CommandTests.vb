@@ -88,13 +88,17 @@ Public Class CommandTests
 
     ''' <summary>
     ''' The table is looked for in My.Application.Info.DirectoryPath, here the add-in's folder, where
-    ''' the build puts the shipped table; for the missing case it is moved aside and put back.
+    ''' the build puts the shipped table: one line a family file that ships in Family (its kind, the
+    ''' folder, and its name). For the missing case it is moved aside and put back.
     ''' </summary>
     <Fact>
     Public Sub TableInfoOpensTheTableAndShowsItsMessageWhenItIsMissing()
         Dim entry As Reflection.Assembly = If(Reflection.Assembly.GetEntryAssembly(), GetType(TableInfo).Assembly)
         Dim tableFile As String = Path.GetDirectoryName(entry.Location) & EncodedStringTable.DecodeAt10598Len32()
         Assert.True(File.Exists(tableFile), tableFile)
+        Dim families As String = Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(entry.Location)), "Family")
+        Assert.Equal(Directory.GetFiles(families, "*.rfa", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(Path.GetDirectoryName(f)) & "," & Path.GetFileNameWithoutExtension(f)).OrderBy(Function(x) x),
+                     File.ReadAllLines(tableFile).Skip(1).OrderBy(Function(x) x))
         AssertOpensWithoutMessage(New TableInfo())
 
         File.Move(tableFile, tableFile & ".aside")

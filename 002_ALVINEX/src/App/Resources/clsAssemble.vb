@@ -7,11 +7,11 @@ Friend Class MateTable
     Friend Property Mate As New List(Of String)
     ''' <summary>
     ''' Maps b to a slot of Mate: 9→0, 10→1, 13→2 and so on up to 41→11; any other b returns "".
-    ''' Mate(1) is read before the Select, so a list with fewer than two entries throws even for an
-    ''' unlisted b, and b=41 needs twelve entries.
+    ''' Only the slot for a listed b is read, so an unlisted b needs no entries, and b=41 needs
+    ''' twelve entries.
     ''' </summary>
     Friend Function GetMate(b As Integer) As String
-        Dim Naiyou As String = Me.Mate(1)
+        Dim Naiyou As String = ""
         Select Case b
             Case 9
                 Naiyou = Me.Mate(0)

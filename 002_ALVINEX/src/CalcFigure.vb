@@ -160,12 +160,12 @@ Public Class CalcFigure
                 ' centre line and each crossing. Example: r1 = r2 = 5 with centres (0,0) and (6,0)
                 ' gives Ratio = 36/60 = 0.6, dA ≈ 53.13°, and crossings (3, 4) and (3, -4).
                 Ratio = (Cr1 ^ 2 + dst ^ 2 - Cr2 ^ 2) / (2 * Cr1 * dst)
-                ' A Ratio of exactly 0 skips the computation, so the result stays 0.
-                If Ratio <> 0 Then
-                    dR = Math.Sqrt(1 - Ratio ^ 2) / Ratio
-                    dA = Math.Atan(dR)
-                    ' Atan returns values in (-π/2, π/2). A negative Ratio gives a negative dR,
-                    ' and adding π keeps the obtuse angle, so Ratio = -0.6 gives dA ≈ 126.87°.
+                ' A Ratio of exactly 0 gives a right angle, dA = 90°. dst is positive here.
+                If dst > 0 Then
+                    dR = Math.Sqrt(1 - Ratio ^ 2)
+                    dA = Math.Atan2(dR, Ratio)
+                    ' Atan2 returns values in [0, π], so the obtuse angle is kept directly:
+                    ' Ratio = -0.6 gives dA ≈ 126.87°.
                     If dA < 0 Then
                         dA = dA + Math.PI
                     End If
@@ -770,8 +770,20 @@ ByRef pz As Double)
                                  ByRef Q2x As Double, ByRef Q2y As Double, ByRef Q2z As Double) As Boolean
         Dim t1, t2, tt1, tt2 As Double
         Dim i As Long
+        Dim aa, bb, cc, dd, ee, den As Double
         t1 = 0.1#
         t2 = 0.1#
+        ' Start from the closest parameters solved directly; the loop then confirms them.
+        aa = V1x ^ 2 + V1y ^ 2 + V1z ^ 2
+        bb = V1x * V2x + V1y * V2y + V1z * V2z
+        cc = V2x ^ 2 + V2y ^ 2 + V2z ^ 2
+        dd = (P1x - P2x) * V1x + (P1y - P2y) * V1y + (P1z - P2z) * V1z
+        ee = (P1x - P2x) * V2x + (P1y - P2y) * V2y + (P1z - P2z) * V2z
+        den = aa * cc - bb * bb
+        If den <> 0 Then
+            t1 = (bb * ee - cc * dd) / den
+            t2 = (aa * ee - bb * dd) / den
+        End If
         For i = 1 To 100
             ' A zero V1 or V2 divides by zero and yields NaN.
             tt1 = ((P2x + t2 * V2x) * V1x + (P2y + t2 * V2y) * V1y + (P2z + t2 * V2z) * V1z - P1x * V1x - P1y * V1y - P1z * V1z) / (V1x ^ 2 + V1y ^ 2 + V1z ^ 2)
@@ -840,12 +852,12 @@ ByRef pz As Double)
         End If
         tb = Math.Abs(LinePointDistArea(x01, y01, x02, y02, x03, y03))
         If tb <> Double.MaxValue Then
-            ' When point 3 projects inside segment 1-2 at a distance equal to half its length, 1-2
-            ' is taken as the diameter. For example, (0,0), (2,0) and (1,1) give centre (1,0) and
+            ' When point 3 lies half the length of segment 1-2 from its midpoint, 1-2 is taken as
+            ' the diameter. For example, (0,0), (2,0) and (1,1) give centre (1,0) and
             ' radius 1.
-            If Math.Abs(tb - PointPointDist(x01, y01, x02, y02) / 2.0) <= 0.0001 Then
+            If Math.Abs(PointPointDist((x01 + x02) / 2.0, (y01 + y02) / 2.0, x03, y03) - PointPointDist(x01, y01, x02, y02) / 2.0) <= 0.0001 Then
                 '中心点
-                Rr = tb
+                Rr = PointPointDist(x01, y01, x02, y02) / 2.0
                 Ox = (x01 + x02) / 2.0
                 Oy = (y01 + y02) / 2.0
                 GoTo LABEL_0
@@ -854,7 +866,7 @@ ByRef pz As Double)
 
         'a,bの算出
         If (Math.Abs(y02 - y03) < 0.0001) Then
-            tb = x01 - x03
+            tb = x02 - x03
         Else
             If (x02 - x03) * (y01 - y03) = 0 Then
                 tb = x01 - x03
@@ -866,7 +878,7 @@ ByRef pz As Double)
         tc = x03 ^ 2 - x01 ^ 2 + y03 ^ 2 - y01 ^ 2
 
         If (Math.Abs(y02 - y03) < 0.0001) Then
-            tg = 1.0#
+            tg = tc - (x03 ^ 2 - x02 ^ 2)
         Else
             tg = (x03 ^ 2 - x02 ^ 2 + y03 ^ 2 - y02 ^ 2) * (y01 - y03) / (y02 - y03)
         End If
@@ -874,7 +886,7 @@ ByRef pz As Double)
         ti = (tc - tg) / tb
         tb = x03 ^ 2 - x02 ^ 2 + y03 ^ 2 - y02 ^ 2
         If (Math.Abs(y02 - y03) < 0.0001) Then
-            tk = 1.0#
+            tk = (tc - ti * (x01 - x03)) / (y01 - y03)
         Else
             tk = (tb - ti * (x02 - x03)) / (y02 - y03)
         End If

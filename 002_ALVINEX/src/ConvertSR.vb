@@ -261,7 +261,6 @@ Public Class ConvertSR
                 End If
             End If
 end_proc:
-            ConvErrFlag = False
             If (SCNPCheck.QuavoniaFlag = 1) Then
                 MakeBuzaiForm.WriteConvertLog()
             End If
@@ -297,8 +296,10 @@ end_proc:
             If (Not t Is Nothing) Then
                 If (t.GetStatus() = Autodesk.Revit.DB.TransactionStatus.Started) Then
                     t.Commit()
-                    tg.Assimilate()
                 End If
+            End If
+            If (tg.GetStatus() = Autodesk.Revit.DB.TransactionStatus.Started) Then
+                tg.Assimilate()
             End If
         End Try
         Return pnRet

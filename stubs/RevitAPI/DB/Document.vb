@@ -314,6 +314,7 @@ Namespace Autodesk.Revit.DB
     Public Class TransactionGroup
         Private ReadOnly _doc As Document
         Private _frame As TxFrame
+        Private _status As TransactionStatus = TransactionStatus.Uninitialized
 
         Public Sub New(document As Document, name As String)
             _doc = document
@@ -321,13 +322,19 @@ Namespace Autodesk.Revit.DB
 
         Public Function Start() As TransactionStatus
             _frame = _doc.PushFrame(0)
-            Return TransactionStatus.Started
+            _status = TransactionStatus.Started
+            Return _status
         End Function
 
         ' Keeps what the group's transactions committed, as one.
         Public Function Assimilate() As TransactionStatus
             _doc.PopFrame(_frame, True) : _frame = Nothing
-            Return TransactionStatus.Committed
+            _status = TransactionStatus.Committed
+            Return _status
+        End Function
+
+        Public Function GetStatus() As TransactionStatus
+            Return _status
         End Function
     End Class
 

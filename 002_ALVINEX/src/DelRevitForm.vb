@@ -250,9 +250,12 @@ Public Class DelRevitForm
                     Me.Guage.Refresh()
 
                     '删除图元
-                    RvtDoc.Delete(ele_r.Id)
-                    ' This regenerates after every single delete, which costs time on large sets.
-                    RvtDoc.Regenerate()
+                    ' An element removed along with an earlier one is no longer valid and is skipped.
+                    If (ele_r.IsValidObject = True) Then
+                        RvtDoc.Delete(ele_r.Id)
+                        ' This regenerates after every single delete, which costs time on large sets.
+                        RvtDoc.Regenerate()
+                    End If
                 Next
                 Me.Guage.Value = Me.Guage.Maximum
                 Me.Guage.Style = ProgressBarStyle.Blocks

@@ -105,6 +105,13 @@ Namespace Autodesk.Revit.DB
             End Get
         End Property
 
+        ' False once the element has left its document (deleted, or deleted along with one it depends on).
+        Public ReadOnly Property IsValidObject As Boolean
+            Get
+                Return Doc IsNot Nothing AndAlso Doc.GetElement(Id) Is Me
+            End Get
+        End Property
+
         ' Elements without a name of their own (walls, floors, family instances, rebar, ...) answer their type's name.
         Public Property Name As String
             Get

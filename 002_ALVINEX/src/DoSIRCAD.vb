@@ -325,6 +325,7 @@ Public Class DoSIRCAD
         Dim mb As New ReadDataForm
         DR = mb.ShowDialog()
         If DR <> System.Windows.Forms.DialogResult.OK Then
+            mb.Dispose()
             Return True
         End If
 
@@ -551,7 +552,7 @@ Public Class DoSIRCAD
         End If
 
         If ret(36) = 1 Then
-            SIRCADdata.ConvAllRebar = False
+            SIRCADdata.ConvAllRebar = True
         End If
         SIRCADdata.ConvTekinXs = CInt(ret(37))
         SIRCADdata.ConvTekinYs = CInt(ret(38))
@@ -845,6 +846,7 @@ Public Class DoSIRCAD
                         Loop
                     End If
                 Catch ex As Exception
+                    Return bl
                 Finally
                     If fn > 0 Then
                         FileClose(fn)

@@ -75,6 +75,7 @@ Public Class LogForm
         Static Busy As Boolean
         If Busy Then Exit Sub
         Busy = True
+        Try
         If SaveDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim FileName As String = SaveDlg.FileName
             If FileName <> "" Then
@@ -86,16 +87,21 @@ Public Class LogForm
                 Dim txt() As String = Tbox.Lines
                 Dim nFileNo As Integer = FreeFile()
                 FileOpen(nFileNo, FileName, OpenMode.Output)
+                Try
                 Dim anIndex As Long
                 ' With no lines, UBound is -1, so the loop is skipped and an empty file is
                 ' written.
                 For anIndex = 0 To UBound(txt)
                     PrintLine(nFileNo, txt(anIndex))
                 Next
+                Finally
                 FileClose(nFileNo)
+                End Try
             End If
         End If
+        Finally
         Busy = False
+        End Try
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click

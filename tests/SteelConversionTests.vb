@@ -24,9 +24,10 @@ Public Class SteelConversionTests
     ''' <summary>
     ''' The steel column point file (text: count, marks, one section record per mark and storey)
     ''' and section file (layout in SIRCADReadSTA.Access3SCsta): record 1 of two 128-byte blocks
-    ''' Dan(0), Dan(1), both C1, the H pattern at head (T) and foot (B), H-400x300x10x16 in X and Y.
+    ''' Dan(0), Dan(1), both C1, the H pattern at head (T) and foot (B), H-400x300x10x16 in X and Y,
+    ''' the steel codes of Dan(1)'s head and foot in X as given (blank: none).
     ''' </summary>
-    Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String)
+    Private Shared Sub WriteColumnSectionFiles(ByVal pointFile As String, ByVal sectionFile As String, Optional ByVal headSteel As String = "", Optional ByVal footSteel As String = "")
         ConversionTests.WritePointFile(pointFile, "C1", "1,1")
         Dim data(255) As Byte
         For Each dan As Integer In {0, 128}
@@ -45,6 +46,8 @@ Public Class SteelConversionTests
             Next
             BitConverter.GetBytes(0S).CopyTo(data, dan + 126)                   ' FileVersion
         Next
+        ConversionTests.Field(headSteel, 1).CopyTo(data, 128 + 28)              ' Dan(1) TXMM
+        ConversionTests.Field(footSteel, 1).CopyTo(data, 128 + 68)              ' Dan(1) BXMM
         File.WriteAllBytes(sectionFile, data)
     End Sub
 
@@ -121,6 +124,33 @@ Public Class SteelConversionTests
             Dim curve As Curve = DirectCast(girder.Location, LocationCurve).Curve
             Assert.Equal({-6000.0, 0, 3500, 0, 0, 3500}, ConversionTests.Ends(curve))
             Assert.Equal({400.0, 200, 8, 13}, sizes(girder.Symbol, {"H", "B", "tw", "tf"}))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A column whose head and foot steels differ (codes A and B, named by the job's part-name map)
+    ''' gets the head's steel in the head parameters and the foot's in the foot ones.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertNewGivesTheSteelColumnItsHeadAndFootSteels()
+        Dim savedPartNames As Dictionary(Of String, String) = Commons.PartNameMap   ' the materials step reloads it from the job
+        Using job As New ConversionTests()
+            Try
+                job.ReadJob({14}, Sub()
+                                      MemberConversionTests.WriteColumnMemberFile(DataIO.ReadIn(EncodedStringTable.DecodeAt19724Len16()), 13)
+                                      WriteColumnSectionFiles(DataIO.ReadIn(EncodedStringTable.ScPointKey0()), DataIO.ReadIn(EncodedStringTable.ScStaKey0()), "A", "B")
+                                      File.WriteAllText(BasicTool.DataPath() & EncodedStringTable.DecodeMapFileName() & BasicTool.JobExtension(BasicTool.JobName()), "A,SN490B" & vbCrLf & "B,SS400" & vbCrLf)
+                                  End Sub, SteelColumn(13, 0, 5000))
+                Dim doc As Document = ConversionTests.NewDocument()
+
+                Assert.True(ConvertSR.Convert_new())
+
+                Assert.Empty(job.errors)
+                Dim column As FamilyInstance = Assert.Single(New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralColumns).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList())
+                Assert.Equal({"SN490B", "SN490B", "SS400", "SS400"}, {"柱頭鋼材材質X", "柱頭鋼材材質", "柱脚鋼材材質X", "柱脚鋼材材質"}.Select(Function(n) column.Symbol.LookupParameter(n).AsString()))
+            Finally
+                Commons.PartNameMap = savedPartNames
+            End Try
         End Using
     End Sub
 

@@ -591,38 +591,38 @@ Partial Public Class MakeBuzaiForm
         CsParam.Kai1 = TYPE_KAIHUU
         CsParam.Kai2 = TYPE_KAIHUU
 
-        CsParam.Top_Danmen_Keizyo_x = TopDan_BXKEI
-        CsParam.Btm_Danmen_Keizyo_x = TopDan_TXKEI
-        CsParam.Top_Steel_Zaisyu_x = TopDan_XSMAT
-        CsParam.Btm_Steel_Zaisyu_x = TopDan_TXSMAT
+        CsParam.Top_Danmen_Keizyo_x = TopDan_TXKEI
+        CsParam.Btm_Danmen_Keizyo_x = TopDan_BXKEI
+        CsParam.Top_Steel_Zaisyu_x = TopDan_TXSMAT
+        CsParam.Btm_Steel_Zaisyu_x = TopDan_XSMAT
 
-        CsParam.Top_Danmen_Keizyo_y = TopDan_BYKEI
-        CsParam.Btm_Danmen_Keizyo_y = TopDan_TYKEI
-        CsParam.Top_Steel_Zaisyu_y = TopDan_YSMAT
-        CsParam.Btm_Steel_Zaisyu_y = TopDan_TYSMAT
+        CsParam.Top_Danmen_Keizyo_y = TopDan_TYKEI
+        CsParam.Btm_Danmen_Keizyo_y = TopDan_BYKEI
+        CsParam.Top_Steel_Zaisyu_y = TopDan_TYSMAT
+        CsParam.Btm_Steel_Zaisyu_y = TopDan_YSMAT
 
         ' Empty keys and materials leave the combined fields untouched. The Y values are applied
         ' after X, so when both are set, Y wins.
         If TopDan_BXKEI <> "" Then
-            CsParam.Top_Danmen_Keizyo = TopDan_BXKEI
+            CsParam.Btm_Danmen_Keizyo = TopDan_BXKEI
         End If
 
         If TopDan_TXKEI <> "" Then
-            CsParam.Btm_Danmen_Keizyo = TopDan_TXKEI
+            CsParam.Top_Danmen_Keizyo = TopDan_TXKEI
         End If
-        If TopDan_XSMAT <> "" Then CsParam.Top_Steel_Zaisyu = TopDan_XSMAT
-        If TopDan_TXSMAT <> "" Then CsParam.Btm_Steel_Zaisyu = TopDan_TXSMAT
+        If TopDan_XSMAT <> "" Then CsParam.Btm_Steel_Zaisyu = TopDan_XSMAT
+        If TopDan_TXSMAT <> "" Then CsParam.Top_Steel_Zaisyu = TopDan_TXSMAT
 
 
         If TopDan_BYKEI <> "" Then
-            CsParam.Top_Danmen_Keizyo = TopDan_BYKEI
+            CsParam.Btm_Danmen_Keizyo = TopDan_BYKEI
         End If
 
         If TopDan_TYKEI <> "" Then
-            CsParam.Btm_Danmen_Keizyo = TopDan_TYKEI
+            CsParam.Top_Danmen_Keizyo = TopDan_TYKEI
         End If
-        If TopDan_YSMAT <> "" Then CsParam.Top_Steel_Zaisyu = TopDan_YSMAT
-        If TopDan_TYSMAT <> "" Then CsParam.Btm_Steel_Zaisyu = TopDan_TYSMAT 'rev574
+        If TopDan_YSMAT <> "" Then CsParam.Btm_Steel_Zaisyu = TopDan_YSMAT
+        If TopDan_TYSMAT <> "" Then CsParam.Top_Steel_Zaisyu = TopDan_TYSMAT 'rev574
 
         ' Uses the first concrete record, starting at index 1, whose PolyRec is pnum. If none
         ' matches, Nakazume_Conc is set to an empty string.

@@ -478,8 +478,8 @@ Gookei1:
                         taType(3).LDD = SIRCADdata.RGS.CDD
                         taType(3).RBB = SIRCADdata.RGS.RBB
                         taType(3).RDD = SIRCADdata.RGS.RDD
-                        taType(2).Length = SIRCADdata.RGS.LLL
-                        taType(3).Length = SIRCADdata.RGS.LLL
+                        taType(2).Length = SIRCADdata.RGS.RLL
+                        taType(3).Length = SIRCADdata.RGS.RLL
 
                     ElseIf staHai AndAlso Not endHai Then
                         stfile = EncodedStringTable.Decode14350_6()

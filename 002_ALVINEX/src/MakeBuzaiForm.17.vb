@@ -153,9 +153,9 @@ Partial Public Class MakeBuzaiForm
         Select Case haiFile
             Case EncodedStringTable.DecodeText308()
                 ScadTool.AIndNode(haiRec, nodeX, nodeY, layer)
-                Dim spanX As Double = sinEx - sinSx
-                Dim spanY As Double = sinEy - sinSy
-                ' Spans are signed end-minus-start values, and a tie picks direction 0. For a
+                Dim spanX As Double = Math.Abs(sinEx - sinSx)
+                Dim spanY As Double = Math.Abs(sinEy - sinSy)
+                ' Spans are absolute end-minus-start lengths, and a tie picks direction 0. For a
                 ' start of (0, 0) and an end of (5000, 3000), 5000 >= 3000 gives direction 0.
                 ' Direction picks which set of cover distances applies further down.
                 If spanX >= spanY Then
@@ -205,8 +205,8 @@ Partial Public Class MakeBuzaiForm
                     End If
                 Next
                 layer = kobaIndex
-                Dim spanX As Double = sinEx - sinSx
-                Dim spanY As Double = sinEy - sinSy
+                Dim spanX As Double = Math.Abs(sinEx - sinSx)
+                Dim spanY As Double = Math.Abs(sinEy - sinSy)
                 If spanX >= spanY Then
                     direction = 0
                 Else

@@ -368,15 +368,15 @@ Partial Public Class MakeBuzaiForm
                         hasPrevX = True
                     End If
                 Else
-                    If SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).STX = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).STY = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).ENX = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).ENX = 0 Then
-                        hasPrevX = False
-                    Else
-                        hasPrevX = True
-                    End If
-                    If SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).STX = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).STY = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).ENX = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).ENY = 0 Then
+                    If SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).STX = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).STY = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).ENX = 0 AndAlso SIRCADdata.SGhai(cellEndX, cellStartY, level, axisDir).ENY = 0 Then
                         hasNextX = False
                     Else
                         hasNextX = True
+                    End If
+                    If SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).STX = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).STY = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).ENX = 0 AndAlso SIRCADdata.SGhai(cellStartX - 1, cellStartY, level, axisDir).ENY = 0 Then
+                        hasPrevX = False
+                    Else
+                        hasPrevX = True
                     End If
                 End If
 
@@ -411,7 +411,7 @@ Partial Public Class MakeBuzaiForm
 
         If SIRCADdata.PolygonArrayNew.Length > i Then
             If SIRCADdata.PolygonArrayNew(i).SolidN.Length > polyNo Then
-                If SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ.Length > 7 Then
+                If SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ.Length > 8 Then
                     '寸法の取得をおこなう
                     ComputeSolidLength = CalcFigure.PointPointDist3D(((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(3).X + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(4).X) / 2), ((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(3).Y + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(4).Y) / 2), ((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(3).Z + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(4).Z) / 2), ((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(7).X + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(8).X) / 2), ((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(7).Y + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(8).Y) / 2), ((SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(7).Z + SIRCADdata.PolygonArrayNew(i).SolidN(polyNo).XYZ(8).Z) / 2))
                     Exit Function

@@ -253,7 +253,7 @@ Partial Public Class MakeBuzaiForm
                 mx1 = Ex - Sx
                 my1 = Ey - Sy
 
-                If mx1 >= my1 Then
+                If Abs(mx1) >= Abs(my1) Then
                     Xpoint = 0
                 Else
                     Xpoint = 1
@@ -706,7 +706,13 @@ Partial Public Class MakeBuzaiForm
 
         Select Case DoSIRCAD.ConvertMode
 
-            ' Material and symbol parameters are applied only in Normal mode.
+            ' Material is applied in Normal and Difference modes; symbol parameters only in Normal mode.
+            Case ConvertModeEnum.Difference
+
+                Dim iSteel = GetSteelMaterialIndex(k, DiffIndex.Brace, -1, False)
+
+                If ConvertFlags(6) OrElse allchange Then RevitUtils.SetParameter_Steel(pNewElement, iSteel)
+
             Case ConvertModeEnum.Normal
 
                 '材料規格の変換　Ｂ－ＢＢＳ

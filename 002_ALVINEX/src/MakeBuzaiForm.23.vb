@@ -446,7 +446,7 @@ Partial Public Class MakeBuzaiForm
                     ' second brace. Candidates left over after the run are the ones with no
                     ' counterpart.
                     BraceCandidates(Idx).RemoveAll(Function(c) c Is Found)
-                    If Not IsInSelectedOrigin(LevelIndex, Idx) Then Return Nothing
+                    If Not IsInSelectedOrigin(LevelIndex, Idx) Then Continue For
                     ' A match in the same direction keeps the old instance and only retypes it
                     ' when the type differs. A reversed match is deleted and placed again, so
                     ' its ends follow the new start and end.
@@ -458,10 +458,10 @@ Partial Public Class MakeBuzaiForm
                         doc.Delete(OldInstance.Id)
                     End If
                 Else
-                    If Not IsInSelectedOrigin(LevelIndex, Idx) Then Return Nothing
+                    If Not IsInSelectedOrigin(LevelIndex, Idx) Then Continue For
                     ' A brace with no existing counterpart is only created when
                     ' ConvertFlags(7) is set.
-                    If Not ConvertFlags(7) Then Return Nothing
+                    If Not ConvertFlags(7) Then Continue For
                 End If
             End If
             If Result Is Nothing Then

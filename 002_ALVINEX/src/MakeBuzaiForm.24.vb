@@ -433,7 +433,7 @@ SET_STAFUGO:
         Dim retry As Integer
         Dim Ok1 As Boolean
         ' Two attempts at most. An exception causes one retry, and after a second exception the
-        ' code goes on with whatever setFloorType holds.
+        ' function returns False.
         For retry = 1 To 2
             Ok1 = False
             Try
@@ -455,6 +455,7 @@ SET_STAFUGO:
             End Try
             If Not Ok1 Then Exit For
         Next
+        If Ok1 Then Return False
 
         ' Same two-attempt rule for building the floors. A False result returns at once and is not
         ' retried.
@@ -474,6 +475,7 @@ SET_STAFUGO:
             End Try
             If Not Ok1 Then Exit For
         Next
+        If Ok1 Then Return False
 
         Return True
 

@@ -183,7 +183,7 @@ Partial Public Class MakeBuzaiForm
                     ' the next solid.
                     Continue For
                 Else
-                    If sameSlab IsNot Nothing Then
+                    If sameSlab IsNot Nothing AndAlso transeferfloor IsNot Nothing Then
                         ' Removes the match so that a later solid cannot claim the same existing
                         ' slab.
                         BraceCandidates.Item(dname).RemoveAll(Function(c) c Is sameSlab)

@@ -349,8 +349,9 @@ Partial Public Class MakeBuzaiForm
 
 
     ''' <summary>
-    ''' Builds one wall per solid of the polygon and returns them. Degenerate geometry or a failed
-    ''' creation returns an empty set. In Difference mode it returns Nothing when the floor is not
+    ''' Builds one wall per solid of the polygon and returns them. Degenerate geometry or a creation
+    ''' that yields no wall returns an empty set; a creation exception is logged and passed on. In
+    ''' Difference mode it returns Nothing when the floor is not
     ''' selected or new walls are not allowed.
     ''' </summary>
     Private Function CreateWallElements(ByVal uiApp As UIApplication, ByVal doc As Document, ByVal wallType As WallType, ByVal polygonIndex As Integer, ByVal floorNo As Integer, ByRef newWall As Wall, ByVal isPlainWall As Boolean, ByRef wallCreated As Boolean, ByRef panelId As ElementId, ByRef panelPoints As List(Of XYZ)) As ElementSet
@@ -547,11 +548,12 @@ Partial Public Class MakeBuzaiForm
             If newWall Is Nothing Then
                 Try
                     ' Creates a structural wall from the closed profile on the base level. Any
-                    ' exception gives an empty set.
+                    ' exception is logged and passed to the caller.
                     newWall = Autodesk.Revit.DB.Wall.Create(doc, curves, wallType.Id, baseLevel.Id, True)
 
                 Catch ex As Exception
-                    Return uiApp.Application.Create.NewElementSet()
+                    Convertlog.Log.wm(ex.Message)
+                    Throw
                 End Try
                 If newWall Is Nothing Then
                     Convertlog.Log.wm(EncodedStringTable.DecodeText445())

@@ -16,7 +16,7 @@ Public Class MaterialConversionTests
     ''' The concrete table ZSETU (layout in SIRCADReadHAI.ReadMateFile_Conc): the record count, then
     ''' per record the polygon record (Int32), the concrete type (2 bytes) and Fc (Single).
     ''' </summary>
-    Private Shared Sub WriteConcreteFile(ByVal fileName As String, ByVal ParamArray fcs As Single())
+    Friend Shared Sub WriteConcreteFile(ByVal fileName As String, ByVal ParamArray fcs As Single())
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write(fcs.Length)
             For i As Integer = 0 To fcs.Length - 1

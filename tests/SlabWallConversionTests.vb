@@ -199,4 +199,30 @@ Public Class SlabWallConversionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With Fc 24 in the concrete table for the wall's polygon, the wall type's layer takes the
+    ''' document's concrete whose name holds " Fc24" (matched without regard to case).
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertNewGivesTheRCWallTheConcreteOfItsGrade()
+        Using job As New ConversionTests()
+            job.ReadJob({23}, Sub()
+                                  WriteFloorMemberFile(37, "W1", 1, 2, 2, 2)
+                                  WriteWallSectionFiles()
+                                  MaterialConversionTests.WriteConcreteFile(DataIO.ReadIn(ScadDataPath.Material_Conc), 24)
+                              End Sub, WallPolygon())
+            Dim doc As Document = ConversionTests.NewDocument()
+            Dim t As New Transaction(doc)
+            t.Start("existing concrete")
+            Dim concreteId As ElementId = Material.Create(doc, EncodedStringTable.DecodeConcretePrefix() & " Fc24")
+            t.Commit()
+
+            Assert.True(ConvertSR.Convert_new())
+
+            Assert.Empty(job.errors)
+            Dim wall As Wall = Assert.Single(New FilteredElementCollector(doc).OfClass(GetType(Wall)).Cast(Of Wall)().ToList())
+            Assert.Equal(concreteId, wall.WallType.GetCompoundStructure().GetMaterialId(0))
+        End Using
+    End Sub
+
 End Class

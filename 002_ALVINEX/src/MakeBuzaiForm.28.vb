@@ -123,7 +123,7 @@ Partial Public Class MakeBuzaiForm
                 For ji As Integer = 0 To UBound(RevitUtils.con_Materials)
                     ' This is a substring match on the upper-cased name, and the first hit wins.
                     ' An exact CommandModelName match is the fallback.
-                    If InStr(StrConv(RevitUtils.con_Materials(ji).MaterialName, VbStrConv.Uppercase), concS) > 0 Then
+                    If InStr(StrConv(RevitUtils.con_Materials(ji).MaterialName, VbStrConv.Uppercase), StrConv(concS, VbStrConv.Uppercase)) > 0 Then
                         totalI = ji
                         Exit For
                     End If

@@ -505,7 +505,7 @@ Partial Public Class MakeBuzaiForm
 
                                 Dim LevelObj1 As Level = TryCast(doc.GetElement(f.LevelId), Level)
 
-                                BuzaiObj.Wall_TopZ = LevelObj1.Elevation + val_unconnect
+                                BuzaiObj.Wall_TopZ = LevelObj1.Elevation + val + val_unconnect
 
                             Else
                                 Dim LevelObj1 As Level = TryCast(doc.GetElement(topLevelId), Level)

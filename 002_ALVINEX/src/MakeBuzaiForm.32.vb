@@ -211,7 +211,6 @@ Partial Public Class MakeBuzaiForm
                 If distance < minDistance Then
                     minDistance = distance
                     nearest = instance
-                    Exit For
                 End If
             End If
         Next

@@ -125,6 +125,7 @@ Partial Public Class MakeBuzaiForm
                     '既存を消してから新しい部材を使用する
                     ret = Nothing
                     doc.Delete(fi.Id)
+                    BraceCandidates(diffIdx).Remove(dp)
                     canplace = True
                 End If
                 ' Three log lines: the outcome and id, the old coordinates, and the new

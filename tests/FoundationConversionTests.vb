@@ -15,16 +15,16 @@ Public Class FoundationConversionTests
 
     ''' <summary>
     ''' A polygon record of the given member kind and grid record, section record 1 and mark F1:
-    ''' the centre line at the job position (6000, 5000) and solid 1 as eight corners around it,
+    ''' the centre line at the job position (<paramref name="x"/>, 5000) and solid 1 as eight corners around it,
     ''' half the width <paramref name="half"/> (0: all on the centre line), four at Z
     ''' <paramref name="bottom"/>, four at Z <paramref name="top"/>.
     ''' </summary>
-    Private Shared Function FoundationPolygon(ByVal lineId As Short, ByVal haiRec As Integer, ByVal half As Double, ByVal bottom As Double, ByVal top As Double) As Action(Of BinaryWriter)
+    Private Shared Function FoundationPolygon(ByVal lineId As Short, ByVal haiRec As Integer, ByVal half As Double, ByVal bottom As Double, ByVal top As Double, Optional ByVal x As Double = 6000) As Action(Of BinaryWriter)
         Dim corners As New List(Of Double())
         For Each z As Double In {bottom, top}
-            corners.AddRange({New Double() {6000 - half, 5000 - half, z}, New Double() {6000 + half, 5000 - half, z}, New Double() {6000 + half, 5000 + half, z}, New Double() {6000 - half, 5000 + half, z}})
+            corners.AddRange({New Double() {x - half, 5000 - half, z}, New Double() {x + half, 5000 - half, z}, New Double() {x + half, 5000 + half, z}, New Double() {x - half, 5000 + half, z}})
         Next
-        Return ConversionTests.Polygon(lineId, "", haiRec, "", 1, "F1", {6000, 5000, bottom}, {6000, 5000, top}, corners)
+        Return ConversionTests.Polygon(lineId, "", haiRec, "", 1, "F1", {x, 5000, bottom}, {x, 5000, top}, corners)
     End Function
 
     ''' <summary>
@@ -58,12 +58,12 @@ Public Class FoundationConversionTests
     ''' The job with the given options, the footing section files and the footing (LineID 2002) at
     ''' grid point X2/Y2, storey 1 (record (3 x 3) x 1 + 3 x 1 + 2 of ScadTool.AIndToriz), a
     ''' 2000 x 2000 box from Z -1500 to 0, and with <paramref name="pile"/> a pile (LineID 2005) of
-    ''' the same grid record right after it, from Z -1500 down to -11500; the files of
-    ''' <paramref name="moreFiles"/> besides.
+    ''' the same grid record right after it, from Z -1500 down to -11500 (one at each X of
+    ''' <paramref name="pileXs"/> if given); the files of <paramref name="moreFiles"/> besides.
     ''' </summary>
-    Friend Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal pile As Boolean, Optional ByVal moreFiles As Action = Nothing)
+    Friend Shared Sub ReadJob(ByVal job As ConversionTests, ByVal optionLines As Integer(), ByVal pile As Boolean, Optional ByVal moreFiles As Action = Nothing, Optional ByVal pileXs As Double() = Nothing)
         Dim polygons As New List(Of Action(Of BinaryWriter)) From {FoundationPolygon(2002S, 14, 1000, -1500, 0)}
-        If pile Then polygons.Add(FoundationPolygon(2005S, 14, 0, -1500, -11500))
+        If pile Then polygons.AddRange(If(pileXs, {6000.0}).Select(Function(x) FoundationPolygon(2005S, 14, 0, -1500, -11500, x)))
         job.ReadJob(optionLines, Sub()
                                      WriteFootingSectionFiles(DataIO.ReadIn(EncodedStringTable.FfPointKey()), DataIO.ReadIn(EncodedStringTable.FfStaKey()))
                                      moreFiles?.Invoke()
@@ -130,6 +130,26 @@ Public Class FoundationConversionTests
             Assert.Equal("F1", pile.Symbol.Name)
             Assert.Equal({0.0, 0, -1500}, PositionMm(pile))
             Assert.Equal("1FL", DirectCast(doc.GetElement(pile.LevelId), Level).Name)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With the grouping option (line 11) too, the footing and every pile under it (here two, at
+    ''' X 5500 and 6500) end in one group.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertNewGroupsTheFootingWithAllItsPiles()
+        Using job As New ConversionTests()
+            ReadJob(job, {9, 10, 11}, True, pileXs:={5500.0, 6500})
+            Dim doc As Document = ConversionTests.NewDocument()
+
+            Assert.True(ConvertSR.Convert_new())
+
+            Assert.Empty(job.errors)
+            Dim placed As List(Of FamilyInstance) = Foundations(doc)
+            Assert.Equal({"場所打ち杭", "場所打ち杭", "独立基礎"}, placed.Select(Function(e) e.Symbol.Family.Name))
+            Dim group As Group = Assert.Single(New FilteredElementCollector(doc).OfClass(GetType(Group)).Cast(Of Group)().ToList())
+            Assert.All(placed, Sub(e) Assert.Equal(group.Id, e.GroupId))
         End Using
     End Sub
 

@@ -191,14 +191,14 @@ Partial Public Class MakeBuzaiForm
             SIRCADdata.KisInfoForRebar(SIRCADdata.KisInfoForRebarN).Eid = KisoInstance.Id
         End If
 
-        ' Each pass replaces the contents of ic, so after the loop ic holds only the id of the
-        ' last element in m. When m is empty or Nothing, ic stays Nothing and no group is made.
+        ' ic is cleared once, and each pass adds one id, so after the loop ic holds the ids of
+        ' all elements in m. When m is empty or Nothing, ic stays Nothing and no group is made.
         If m IsNot Nothing AndAlso m.Size > 0 Then
             Dim Tmp As IEnumerator = m.GetEnumerator()
+            ic = KisoInstance.GetValidTypes
+            ic.Clear()
             Do While Tmp.MoveNext()
                 Dim Tmp2 As Element = DirectCast(Tmp.Current, Element)
-                ic = KisoInstance.GetValidTypes
-                ic.Clear()
                 ic.Add(Tmp2.Id)
             Loop
         End If ' If m IsNot Nothing AndAlso m.Size > 0 
@@ -681,10 +681,10 @@ Partial Public Class MakeBuzaiForm
         End If ' If ConvertMode = ConvertModeEnum.Normal Then
 
         ' ReferenceElevation only ever moves down. It goes to the footing bottom minus 1000 mm;
-        ' for example, 9500 + 0 - 800 - 1000 = 7700 mm, then converted with mm2inch.
-        If ConvertTool.mm2inch(dBEHeighti + SIRCADdata.BasicGrid.Zpos(SirCount) - SIRCADdata.FFS.FH1 - 1000) < MakeLevelForm.ReferenceElevation Then
+        ' for example, 9500 - 800 - 1000 = 7700 mm, then converted with mm2inch.
+        If ConvertTool.mm2inch(dBEHeighti - SIRCADdata.FFS.FH1 - 1000) < MakeLevelForm.ReferenceElevation Then
 
-            MakeLevelForm.ReferenceElevation = ConvertTool.mm2inch(dBEHeighti + SIRCADdata.BasicGrid.Zpos(SirCount) - SIRCADdata.FFS.FH1 - 1000)
+            MakeLevelForm.ReferenceElevation = ConvertTool.mm2inch(dBEHeighti - SIRCADdata.FFS.FH1 - 1000)
 
         End If ' If mm2inch(...) < ReferenceElevation 
 

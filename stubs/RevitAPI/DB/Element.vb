@@ -161,6 +161,12 @@ Namespace Autodesk.Revit.DB
             End Get
         End Property
 
+        Public ReadOnly Property GroupId As ElementId
+            Get
+                Return IdOf("GroupId")
+            End Get
+        End Property
+
         ' A box solid around the element's geometry (family instances: inside a GeometryInstance).
         Public ReadOnly Property Geometry(options As Options) As GeometryElement
             Get

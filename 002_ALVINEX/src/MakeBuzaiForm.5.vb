@@ -152,7 +152,7 @@ Partial Public Class MakeBuzaiForm
                     ' A type name in the filter list means the existing element is kept untouched
                     ' and no new instance is placed for this solid.
                     If IsInFilterList(difIndex, difName.ToUpper, z) Then
-                        instanceSet.Insert(difFamI)
+                        If difFamI IsNot Nothing Then instanceSet.Insert(difFamI)
                         Continue For
                     Else
                         If matchi.Segment IsNot Nothing Then

@@ -1023,6 +1023,7 @@ Private Function SplitPolygonSolid(ByVal PolyNo As Integer, ByVal Jbuzai As Inte
             End Select
         End If
     End If
+    If PolygonArrayNew(PolyNo).SolidNum = Buzai.SolidNum Then
     PolygonArrayNew(PolyNo).SolidNum = Buzai.SolidNum
     ReDim PolygonArrayNew(PolyNo).SolidN(Buzai.SolidNum)
     For I = 1 To Buzai.SolidNum
@@ -1036,6 +1037,7 @@ Private Function SplitPolygonSolid(ByVal PolyNo As Integer, ByVal Jbuzai As Inte
             PolygonArrayNew(PolyNo).SolidN(I).XYZ(J).Z = Buzai.SolidN(I).XYZ(J).Z
         Next J
     Next I
+    End If
     Return True
 End Function
 

@@ -174,9 +174,9 @@ Partial Public Class MakeTekinForm
 
             If TypeOf inst Is FamilyInstance Then
 
-                loc = inst
-                If loc.Id.Equals(hostId) Then
+                If inst.Id.Equals(hostId) Then
 
+                    loc = inst
                     Exit For
 
                 End If
@@ -188,6 +188,8 @@ Partial Public Class MakeTekinForm
         ' Bars are placed only when hanchi is 0 and Chk_RebarGir is set, or hanchi is 1 and
         ' Chk_RebarH_G is set. Any other combination places nothing and still returns True.
         If (SIRCADdata.GirInfoForRebar(CInt(n1)).hanchi = 0 And SIRCADdata.Chk_RebarGir) Or (SIRCADdata.GirInfoForRebar(CInt(n1)).hanchi = 1 And SIRCADdata.Chk_RebarH_G) Then
+
+            If loc Is Nothing Then Return result
 
             For m1 = 1 To SIRCADdata.Detail3DArrayNew_Gir(CInt(girderIndex)).ObiAbaraBlockN
 

@@ -130,11 +130,6 @@ Partial Public Class MakeTekinForm
 
                 ' Each curve is written end point 1 first, then end point 0.
                 label = label & FormatLineCoordinates(curves(i).GetEndPoint(1), curves(i).GetEndPoint(0))
-                If IsBusy = True Then
-
-                    CreateModelLines(curves, doc)
-
-                End If
 
             Catch ex As Exception
 
@@ -145,6 +140,12 @@ Partial Public Class MakeTekinForm
             End Try
 
         Next
+
+        If IsBusy = True Then
+
+            CreateModelLines(curves, doc)
+
+        End If
 
         Return label
 

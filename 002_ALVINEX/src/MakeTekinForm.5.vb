@@ -109,12 +109,15 @@ Partial Public Class MakeTekinForm
         Dim e As Element = Nothing
         For Each fi As FamilyInstance In d
             If TypeOf fi Is FamilyInstance Then
-                e = fi
-                If (e.Id.Equals(rcolid)) Then
+                If (fi.Id.Equals(rcolid)) Then
+                    e = fi
                     Exit For
                 End If
             End If
         Next
+        If e Is Nothing Then
+            GoTo Lx
+        End If
 
         ' With ConvSumupFlag set, each block becomes one Rebar from its first outline, repeated
         ' hoopnum times at spacing pit by a layout. Otherwise every outline up to hoopnum becomes

@@ -217,12 +217,13 @@ Partial Public Class MakeTekinForm
         ' first match.
         For Each instance As FamilyInstance In collector
             If TypeOf (instance) Is FamilyInstance Then
-                hostElement = instance
-                If hostElement.Id.Equals(targetId) Then
+                If instance.Id.Equals(targetId) Then
+                    hostElement = instance
                     Exit For
                 End If
             End If
         Next
+        If hostElement Is Nothing Then Return result
 
         intersects = False
 
@@ -452,7 +453,7 @@ Partial Public Class MakeTekinForm
                     Return result
                 End If
                 Try
-                    Dim groupIds As System.Collections.Generic.ICollection(Of ElementId) = Nothing
+                    Dim groupIds As System.Collections.Generic.ICollection(Of ElementId) = New List(Of ElementId)
                     rebar1 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves1, hookOrient1, hookOrient4, RebarStyle.Standard)
 
                     If rebar1 Is Nothing = False Then
@@ -462,7 +463,7 @@ Partial Public Class MakeTekinForm
                         groupIds.Add((CType(rebar1, Autodesk.Revit.DB.Element)).Id)
                     End If
                     ' The extra curve lists are optional; only non-empty ones become bars, and
-                    ' their ids are collected only when the first bar exists.
+                    ' their ids are collected for grouping.
                     If curves2.Count > 0 Then
                         rebar2 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves2, hookOrient1, hookOrient4, RebarStyle.Standard)
                         If rebar2 Is Nothing = False And groupIds Is Nothing = False Then groupIds.Add((CType(rebar2, Autodesk.Revit.DB.Element)).Id)

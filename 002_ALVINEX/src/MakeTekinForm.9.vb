@@ -378,11 +378,8 @@ Partial Public Class MakeTekinForm
         Dim zanoDIR As String = ""
         Dim zanofnm As String = ""
         Dim zanofff As Integer = 0
-        Dim zanohead As String = ""
-        Dim a0 As String = ""
-        Dim uhan As Integer = 0
 
-        ' There is room for 101 records at indices 0 to 100. A longer file runs past the bounds.
+        ' There is room for 101 records at indices 0 to 100 at first. A longer file grows the arrays.
         ReDim tekin(100)
         ReDim tekga(100)
         zanono = -1
@@ -417,23 +414,7 @@ Partial Public Class MakeTekinForm
             On Error GoTo 0
 
             If Not errorokada Then
-                zanohead = LineInput(zanofff) '1st line
-
-                While Not EOF(zanofff)
-                    zanono = zanono + 1
-                    ' Each record has three comma-separated fields. The first is the name, the
-                    ' second is read and dropped, and the third must convert to a number.
-                    For uhan = 1 To 3
-                        Input(zanofff, a0)
-                        Select Case uhan
-                            Case 1
-                                tekin(zanono) = a0
-                            Case 3
-                                tekga(zanono) = a0
-                        End Select
-                    Next uhan
-                End While
-                FileClose(zanofff)
+                ReadTableRecords(zanofff, zanono, tekin, tekga)
             End If
         End If
 
@@ -482,6 +463,36 @@ Partial Public Class MakeTekinForm
 
 
     End Function
+
+    Private Sub ReadTableRecords(ByVal zanofff As Integer, ByRef zanono As Integer, ByRef tekin() As String, ByRef tekga() As Double)
+        Dim zanohead As String = ""
+        Dim a0 As String = ""
+        Dim uhan As Integer = 0
+        Try
+            zanohead = LineInput(zanofff) '1st line
+
+            While Not EOF(zanofff)
+                zanono = zanono + 1
+                If zanono > UBound(tekin) Then
+                    ReDim Preserve tekin(zanono + 100)
+                    ReDim Preserve tekga(zanono + 100)
+                End If
+                ' Each record has three comma-separated fields. The first is the name, the
+                ' second is read and dropped, and the third must convert to a number.
+                For uhan = 1 To 3
+                    Input(zanofff, a0)
+                    Select Case uhan
+                        Case 1
+                            tekin(zanono) = a0
+                        Case 3
+                            tekga(zanono) = a0
+                    End Select
+                Next uhan
+            End While
+        Finally
+            FileClose(zanofff)
+        End Try
+    End Sub
 
     Private Sub OnOkClick(sender As Object, e As EventArgs) Handles Me.Activated
         ' Activated fires again each time the form regains focus. Changing Tag on the first pass

@@ -20,7 +20,7 @@ Public Class Quavonia_MenuForm
 
     Private Sub _btnFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
-        Dim fileOpenDialog As OpenFileDialog = New OpenFileDialog()
+        Using fileOpenDialog As OpenFileDialog = New OpenFileDialog()
         fileOpenDialog.Filter = EncodedStringTable.DecodeText131()
         fileOpenDialog.FileName = EncodedStringTable.DecodeAt23972Len36()
         Dim res As DialogResult
@@ -39,6 +39,7 @@ Public Class Quavonia_MenuForm
             'ボタンは押せる状態へ
             Button1.Enabled = System.IO.File.Exists(fi)
         End If
+        End Using
     End Sub
 
 

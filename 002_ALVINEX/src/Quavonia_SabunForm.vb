@@ -73,7 +73,12 @@ Public Class Quavonia_SabunForm
         End If
         MakeBuzaiForm.FilterEnabled = CheckBox8.Checked
         MakeBuzaiForm.IncludeNeighbour = CheckBox9.Checked
-        Dim revZ As List(Of String) = SIRCADdata.Tnam.ZOrigin.Skip(1).Reverse().ToList()
+        Dim revZ As List(Of String)
+        If SIRCADdata.Tnam.ZOrigin.Count(Function(a) a Is Nothing) < 2 Then
+            revZ = SIRCADdata.Tnam.ZOrigin.Skip(1).Reverse().ToList()
+        Else
+            revZ = SIRCADdata.Tnam.Z.Skip(1).Reverse().ToList()
+        End If
         Dim idx1 As Integer = revZ.FindIndex(Function(j) j = ComboBox1.Text)
         Dim idx2 As Integer = revZ.FindIndex(Function(n) n = ComboBox2.Text)
 

@@ -191,16 +191,15 @@ Partial Public Class SIRCADReadHAI
         Dim ConcreteUnit As Integer
 
 
-        Dim RebarFileUnitKey As Integer
-        Dim TakasaFileUnitKey As Integer
-        Dim HeightKey As Integer
-        Dim KatashuKey As Integer
-        Dim UnitKey As Integer
-        Dim UnitVolKey As Integer
+        Dim RebarFileUnitKey As String
+        Dim TakasaFileUnitKey As String
+        Dim HeightKey As String
+        Dim KatashuKey As String
+        Dim UnitKey As String
+        Dim UnitVolKey As String
 
         ' This is a two-step lookup: these calls return the key names used by the second group of
-        ' calls below. GetSetting returns a string, and assigning it to an Integer throws when the
-        ' text is not numeric.
+        ' calls below. GetSetting returns a string, and the key names are kept as strings.
         RebarFileUnitKey = GetSetting(YearFolderName, COLLECTION_GROUP, NAME_KEY_REBARFILE_UNIT_MM, SECTION_APPPATH)
         TakasaFileUnitKey = GetSetting(YearFolderName, COLLECTION_GROUP, NAME_KEY_TAKASAFILE_UNIT_MM, SECTION_APPPATH)
         KatashuKey = GetSetting(YearFolderName, COLLECTION_GROUP, NAME_KEY_BUILD_KATASHU, SECTION_APPPATH)
@@ -239,6 +238,7 @@ Partial Public Class SIRCADReadHAI
         FileClose(wfn)
 
         ReadOut(COLLECTION_SIRCAD_SIGUTI)
+        Return True
         '----------------------------------------------------------
     End Function
 

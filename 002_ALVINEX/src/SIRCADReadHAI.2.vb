@@ -257,7 +257,7 @@ Partial Public Class SIRCADReadHAI
                     FileOpen(FILNUM1, FILNAM1, OpenMode.Binary)
                 End If
 
-                If Dir(FILNAM2) <> "" Then
+                If FILNAM2 <> "" AndAlso Dir(FILNAM2) <> "" Then
                     FILNUM2 = FreeFile()
                     FileOpen(FILNUM2, FILNAM2, OpenMode.Binary)
                 End If

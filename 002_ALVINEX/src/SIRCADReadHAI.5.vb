@@ -39,6 +39,7 @@ Partial Public Class SIRCADReadHAI
 
         ws = DataIO.ReadIn(Ctx.Text.DBフォルダ.SLAB)
         If ws <> "" Then
+          Try
             If Dir(ws) <> "" Then
 
                 ' Sized for floors 0..Nspz+1. The second bound is replaced once the headers have
@@ -49,6 +50,7 @@ Partial Public Class SIRCADReadHAI
 
                 mDB = FreeFile()
                 FileOpen(mDB, ws, OpenMode.Binary)
+              Try
                 Mx = 0
                 For I = 0 To SIRCADdata.Nspz + 1
                     Rec1 = I * 6L + 1
@@ -109,13 +111,17 @@ Partial Public Class SIRCADReadHAI
                     Next
                 Next
 
+              Finally
                 FileClose(mDB)
+              End Try
             End If
 
             ' Set even when Dir found no file at the path.
             Access3SLABThai = True
+          Finally
             ' Called only when ReadIn returned a path.
             DataIO.ReadOut(Ctx.Text.DBフォルダ.SLAB)
+          End Try
         End If
 
 

@@ -143,7 +143,7 @@ Partial Public Class SIRCADReadHAI
             Dim StrErr As System.String
             StrErr = ""
         Finally
-            FileClose(FileidXWT)
+            If FileidXWT > 0 Then FileClose(FileidXWT)
         End Try
     End Function
 

@@ -74,7 +74,7 @@ Partial Public Class SIRCADReadHAI
                             RecArray(ii) = 0
                             SIRCADdata.WWThaiInfo(ii).RecNum = RecArray(ii)
                             SIRCADdata.WWThaiInfo(ii).HeadRec = HeadRecArray(ii)
-                            Dim addr1 As Long = (ii - 1) * 6 + 1
+                            Dim addr1 As Long = ii * 6 + 1
                             Dim sVal As Short = CShort(SIRCADdata.WWThaiInfo(ii).RecNum) '±°ºÌ§²Ä 
                             FilePut(fio, sVal, addr1)
                             addr1 = addr1 + 2
@@ -349,6 +349,7 @@ Partial Public Class SIRCADReadHAI
 
         ' FileShare.ReadWrite lets other processes keep the file open for reading or writing while
         ' this reads it.
+        Try
         fsRead = New System.IO.FileStream(osFileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         tr = New System.IO.StreamReader(fsRead, System.Text.Encoding.GetEncoding(GC.CommonConst.SHIFT_JIS))
 
@@ -383,6 +384,14 @@ Partial Public Class SIRCADReadHAI
         If err Then
             SIRCADdata.TALTANORMage.MageLimit = dValue '‰ºŒÀÃÞ¯¹
         End If
+        Finally
+            If tr IsNot Nothing Then
+                tr.Close()
+            End If
+            If fsRead IsNot Nothing Then
+                fsRead.Close()
+            End If
+        End Try
 
         Return functionReturnValue
 

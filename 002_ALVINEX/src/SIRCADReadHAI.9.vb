@@ -128,6 +128,7 @@ Partial Public Class SIRCADReadHAI
             If Dir(FileName) <> "" Then
                 IsExistDetailTiku = CBool(LoadMageSettings(FileName))
             End If
+            DataIO.ReadOut(ScadDataPath.Deatil3DTiku)
         End If
 
         ' The detail files alone are not enough; the Tiku settings must load too.
@@ -265,7 +266,7 @@ Partial Public Class SIRCADReadHAI
                     If Fno > 0 Then FileClose(Fno)
                 End Try
             End If
-            DataIO.ReadOut(ScadDataPath.Material_Conc)
+            DataIO.ReadOut(ScadDataPath.Material_Rebar)
         End If
     End Function
 

@@ -25,7 +25,7 @@ Public Class ShowURL
     End Sub
 
     Private Sub SetUpForm()
-        ' This runs inside the constructor, so a Title set after New does not change the caption.
+        ' This runs inside the constructor; a Title set after New is applied to the caption on Load.
         If Title = "" Then
             Text = RevitSupport.AppServices.Application.Info.AssemblyName
         Else
@@ -52,6 +52,10 @@ Public Class ShowURL
     Private Sub btOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btOpen.Click
         Dim ProductLink As String = Global.App.Resources.EncodedStringTable.DecodeAt30002Len122()
         Process.Start(ProductLink)
+    End Sub
+
+    Private Sub ShowURL_ApplyTitle(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        If Title <> "" Then Text = Title
     End Sub
 
     Private Sub btEnd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btEnd.Click

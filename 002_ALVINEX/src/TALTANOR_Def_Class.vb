@@ -191,6 +191,7 @@ Public Class VersionInfo
         Dim f As New SysInfoForm
         Dim dr As DialogResult
         dr = f.ShowDialog()
+        f.Dispose()
         ' Only OK counts as Succeeded; closing the form any other way returns Cancelled.
         If dr = Windows.Forms.DialogResult.OK Then
             Return Result.Succeeded
@@ -244,9 +245,11 @@ Public Class TableInfo
 
         If System.IO.File.Exists(TableFile) Then
             Dim p As Process = System.Diagnostics.Process.Start(TableFile)
-            p.WaitForExit()
-            p.Close()
-            p.Dispose()
+            If p IsNot Nothing Then
+                p.WaitForExit()
+                p.Close()
+                p.Dispose()
+            End If
         Else
             MessageBox.Show(EncodedStringTable.DecodeAt10326Len52(), Commons.YearFolderName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If

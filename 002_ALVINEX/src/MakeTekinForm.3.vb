@@ -158,12 +158,13 @@ Partial Public Class MakeTekinForm
         rebarHost = Nothing
         For Each elm As FamilyInstance In collector
             If TypeOf elm Is FamilyInstance Then
-                rebarHost = elm
-                If rebarHost.Id.Equals(rebarElmId) Then
+                If elm.Id.Equals(rebarElmId) Then
+                    rebarHost = elm
                     Exit For
                 End If
             End If
         Next
+        If rebarHost Is Nothing Then Return RtnVal
 
 
         ' With ConvSumupFlag set, each block makes one rebar and lays it out as a numbered set.

@@ -97,13 +97,14 @@ Partial Public Class MakeTekinForm
         ' the Eid stored for the matched column.
         For Each e As FamilyInstance In tekin_fc
             If TypeOf (e) Is FamilyInstance Then
-                col = e
-                If col.Id.Equals(colId) = True Then
+                If e.Id.Equals(colId) = True Then
                     'col is Column from Eid
+                    col = e
                     Exit For
                 End If
             End If
         Next
+        If col Is Nothing Then GoTo continuenextcolumn
 
         Dim tshape As RebarShape = Nothing
         Dim tekinElem As Element = Nothing

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Constants imported by SIRCADReadHAI.10.vb: DataIO.ReadIn keys of its data files and the
+''' Constants imported by SIRCADReadHAI.SteelAndPolygons.vb: DataIO.ReadIn keys of its data files and the
 ''' section, key names and defaults of its Visual Basic program settings.
 ''' </summary>
 Public NotInheritable Class ConstantEntity

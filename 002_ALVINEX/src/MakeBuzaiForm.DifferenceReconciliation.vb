@@ -7,7 +7,7 @@ Partial Public Class MakeBuzaiForm
     ''' flags set, the points stay unchanged. With neither set, converror is raised and the points
     ''' stay unchanged.
     ''' </summary>
-    Private Shared Sub AdjustEndpoints(ByRef startpoint As XYZ, ByRef endpoint As XYZ, ByRef converror As Boolean, ByVal origin As XYZ, ByVal endorigin As XYZ, ByVal gridLayer As Integer, ByVal x As Integer, ByVal y As Integer)
+    Private Shared Sub AdjustEndpoints(ByRef startpoint As XYZ, ByRef endpoint As XYZ, ByRef converror As Boolean, ByVal origin As XYZ, ByVal endorigin As XYZ, ByVal polygonIndex As Integer, ByVal x As Integer, ByVal y As Integer)
         Dim choosegridxy As Boolean = ConvertFlags(5)
         Dim usesiricad As Boolean = ConvertFlags(1)
         ' The member vector is taken before startpoint is rewritten, so the new endpoint keeps the
@@ -21,7 +21,7 @@ Partial Public Class MakeBuzaiForm
             ' are indexed differently.
             startpoint = New XYZ(MakeGridForm.XGridPositions(x - 1).Item2, MakeGridForm.YGridPositions(y - 1).Item2, ConvertTool.inch2mm(startpoint.Z))
             Dim currentBasePoint As XYZ = New XYZ(SIRCADdata.BasicGrid.Xpos(x), SIRCADdata.BasicGrid.Ypos(y), 0)
-            Dim cp As XYZ = New XYZ(SIRCADdata.PolygonArrayNew(gridLayer).SinSx, SIRCADdata.PolygonArrayNew(gridLayer).SinSy, 0)
+            Dim cp As XYZ = New XYZ(SIRCADdata.PolygonArrayNew(polygonIndex).SinSx, SIRCADdata.PolygonArrayNew(polygonIndex).SinSy, 0)
             Dim distFromcp As XYZ = cp - currentBasePoint
             startpoint = startpoint + distFromcp
             endpoint = startpoint + len
@@ -48,7 +48,7 @@ Partial Public Class MakeBuzaiForm
     ''' to keep or Nothing. Returning False leaves placement to canplace. In any other mode this
     ''' returns False, with ret Nothing and canplace True.
     ''' </summary>
-    Private Shared Function ReconcileInstance(doc As Document, diffIdx As DiffIndex, gridLayer As Integer, Current_g As Integer, Current_h As Integer, x As Integer, y As Integer, count As Integer, sinz As Double, edinz As Double, startpoint As XYZ, endpoint As XYZ, ByRef ret As FamilyInstance, ByRef paralist As List(Of String), ByRef fs As FamilySymbol, ByRef canplace As Boolean) As Boolean
+    Private Shared Function ReconcileInstance(doc As Document, diffIdx As DiffIndex, startGridX As Integer, startGridY As Integer, endGridX As Integer, endGridY As Integer, levelIndex As Integer, polygonIndex As Integer, sinz As Double, edinz As Double, startpoint As XYZ, endpoint As XYZ, ByRef ret As FamilyInstance, ByRef paralist As List(Of String), ByRef fs As FamilySymbol, ByRef canplace As Boolean) As Boolean
         Dim dp As BuzaiItem
         ret = Nothing
         canplace = True
@@ -64,7 +64,7 @@ Partial Public Class MakeBuzaiForm
                 Dim fi As FamilyInstance = TryCast(dp.Instance, FamilyInstance)
                 Dim word As String = fi.Symbol.Name
                 '図面上にある場合
-                Dim ret_pleace As Boolean = IsInFilterList(diffIdx, word.ToUpper, y)
+                Dim ret_pleace As Boolean = IsInFilterList(diffIdx, word.ToUpper, levelIndex)
                 If ret_pleace Then
                     ret = fi
                     Return True
@@ -76,7 +76,7 @@ Partial Public Class MakeBuzaiForm
                                                    End Function)
 
                 'SICADにある場合
-                Dim ret_pleace2 As Boolean = IsInSelectedOrigin(y, diffIdx)
+                Dim ret_pleace2 As Boolean = IsInSelectedOrigin(levelIndex, diffIdx)
                 If Not ret_pleace2 Then
                     'SICADにない場合
                     '消す
@@ -88,9 +88,9 @@ Partial Public Class MakeBuzaiForm
 
                 '座標の入れ替え
                 If diffIdx = DiffIndex.Column Then
-                    AdjustEndpoints(startpoint, endpoint, converror, dp.Point1, dp.Point2, count, gridLayer, Current_g)
+                    AdjustEndpoints(startpoint, endpoint, converror, dp.Point1, dp.Point2, polygonIndex, startGridX, startGridY)
                 Else
-                    AdjustGridPoints(startpoint, endpoint, converror, dp.Point1, dp.Point2, count, gridLayer, Current_g, Current_h, x, y)
+                    AdjustGridPoints(startpoint, endpoint, converror, dp.Point1, dp.Point2, polygonIndex, startGridX, startGridY, endGridX, endGridY, levelIndex)
                 End If
 
                 ' needmove is True when both ends lie within MatchTolerance, or when conversion
@@ -137,13 +137,13 @@ Partial Public Class MakeBuzaiForm
                 Dim middlePoint As XYZ
                 '作成の場合
                 Dim word As String = fs.Name
-                Dim ret_pleace As Boolean = IsInFilterList(diffIdx, word.ToUpper, y)
+                Dim ret_pleace As Boolean = IsInFilterList(diffIdx, word.ToUpper, levelIndex)
                 If ret_pleace Then
                     ret = Nothing
                     Return True
                 End If
                 'SICADにある場合
-                Dim ret_pleace2 As Boolean = IsInSelectedOrigin(y, diffIdx)
+                Dim ret_pleace2 As Boolean = IsInSelectedOrigin(levelIndex, diffIdx)
                 If ret_pleace2 = False Then
                     ret = Nothing
                     Return True

@@ -1,5 +1,5 @@
 ' Stand-in for Autodesk Revit's API (not Revit), written from the calls of the ALVINEX add-in.
-' Enumerations of Autodesk.Revit.DB. Numbers are Revit's where they are known (GAPS.md and the SDK's
+' Enumerations of Autodesk.Revit.DB. Numbers are Revit's where they are known (the SDK's
 ' BuiltInCategory ids); members without a number only need to be distinct here.
 
 Namespace Autodesk.Revit.DB

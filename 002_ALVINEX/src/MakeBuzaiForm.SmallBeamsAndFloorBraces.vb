@@ -131,7 +131,7 @@ Partial Public Class MakeBuzaiForm
                 mx1 = Ex - Sx
                 my1 = Ey - Sy
 
-                If mx1 >= my1 Then
+                If Abs(mx1) >= Abs(my1) Then
                     Xpoint = 0
                 Else
                     Xpoint = 1
@@ -172,7 +172,7 @@ Partial Public Class MakeBuzaiForm
                 mx1 = Ex - Sx
                 my1 = Ey - Sy
 
-                If mx1 >= my1 Then
+                If Abs(mx1) >= Abs(my1) Then
                     Xpoint = 0
                 Else
                     Xpoint = 1

@@ -370,8 +370,8 @@ Partial Public Class MakeBuzaiForm
             Case EncodedStringTable.DecodeText308()
                 '(ScadHAIStructure.YUKAHAITI)
                 ScadTool.AIndNode(Hrec, ISEC, ISV, ISH)
-                Dim DifX As Double = sinEx - sinSx
-                Dim DifY As Double = sinEy - sinSy
+                Dim DifX As Double = Math.Abs(sinEx - sinSx)
+                Dim DifY As Double = Math.Abs(sinEy - sinSy)
                 If DifX >= DifY Then
                     ISW = 0
                 Else

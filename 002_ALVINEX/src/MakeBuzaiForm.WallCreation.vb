@@ -100,8 +100,8 @@ Partial Public Class MakeBuzaiForm
 
             Case EncodedStringTable.DecodeText308()
                 ScadTool.AIndNode(haiRec, indexA, indexB, floorNo)
-                Dim spanX As Double = sinEx - sinSx
-                Dim spanY As Double = sinEy - sinSy
+                Dim spanX As Double = Math.Abs(sinEx - sinSx)
+                Dim spanY As Double = Math.Abs(sinEy - sinSy)
 
                 If spanX < spanY Then
                     subIndex = 1

@@ -707,20 +707,14 @@ Partial Public Class MakeBuzaiForm
         Select Case DoSIRCAD.ConvertMode
 
             ' Material is applied in Normal and Difference modes; symbol parameters only in Normal mode.
-            Case ConvertModeEnum.Difference
-
-                Dim iSteel = GetSteelMaterialIndex(k, DiffIndex.Brace, -1, False)
-
-                If ConvertFlags(6) OrElse allchange Then RevitUtils.SetParameter_Steel(pNewElement, iSteel)
-
-            Case ConvertModeEnum.Normal
+            Case ConvertModeEnum.Normal, ConvertModeEnum.Difference
 
                 '材料規格の変換　Ｂ－ＢＢＳ
                 Dim iSteel = GetSteelMaterialIndex(k, DiffIndex.Brace, -1, False)
 
                 If ConvertFlags(6) OrElse allchange Then RevitUtils.SetParameter_Steel(pNewElement, iSteel)
 
-                ApplySymbolParameters(beamtype, pNewElement, FamParam, True)
+                If DoSIRCAD.ConvertMode = ConvertModeEnum.Normal Then ApplySymbolParameters(beamtype, pNewElement, FamParam, True)
 
             Case Else
 

@@ -166,9 +166,6 @@ Public Class CalcFigure
                     dA = Math.Atan2(dR, Ratio)
                     ' Atan2 returns values in [0, π], so the obtuse angle is kept directly:
                     ' Ratio = -0.6 gives dA ≈ 126.87°.
-                    If dA < 0 Then
-                        dA = dA + Math.PI
-                    End If
                     dX = Cx2 - Cx1
                     dY = Cy2 - Cy1
                     ' dq is the direction from centre 1 to centre 2. When dX < 0, the π shift

@@ -457,28 +457,25 @@ Partial Public Class MakeTekinForm
                     rebar1 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves1, hookOrient1, hookOrient4, RebarStyle.Standard)
 
                     If rebar1 Is Nothing = False Then
-                        ' GetValidTypes serves here only to obtain a mutable ElementId collection;
-                        ' it is cleared at once so it holds just the bar ids of this entry.
-                        groupIds = CType(rebar1, Autodesk.Revit.DB.Element).GetValidTypes : groupIds.Clear()
                         groupIds.Add((CType(rebar1, Autodesk.Revit.DB.Element)).Id)
                     End If
                     ' The extra curve lists are optional; only non-empty ones become bars, and
                     ' their ids are collected for grouping.
                     If curves2.Count > 0 Then
                         rebar2 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves2, hookOrient1, hookOrient4, RebarStyle.Standard)
-                        If rebar2 Is Nothing = False And groupIds Is Nothing = False Then groupIds.Add((CType(rebar2, Autodesk.Revit.DB.Element)).Id)
+                        If rebar2 Is Nothing = False Then groupIds.Add((CType(rebar2, Autodesk.Revit.DB.Element)).Id)
                     End If
                     If curves3.Count > 0 Then
                         rebar3 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves3, hookOrient1, hookOrient4, RebarStyle.Standard)
-                        If rebar3 Is Nothing = False And groupIds Is Nothing = False Then groupIds.Add((CType(rebar3, Autodesk.Revit.DB.Element)).Id)
+                        If rebar3 Is Nothing = False Then groupIds.Add((CType(rebar3, Autodesk.Revit.DB.Element)).Id)
                     End If
                     If curves4.Count > 0 Then
                         rebar4 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves4, hookOrient1, hookOrient4, RebarStyle.Standard)
-                        If rebar4 Is Nothing = False And groupIds Is Nothing = False Then groupIds.Add((CType(rebar4, Autodesk.Revit.DB.Element)).Id)
+                        If rebar4 Is Nothing = False Then groupIds.Add((CType(rebar4, Autodesk.Revit.DB.Element)).Id)
                     End If
                     If curves5.Count > 0 Then
                         rebar5 = CreateRebarFromCurves(barType, hostElement, startHook, endHook, normal, curves5, hookOrient1, hookOrient4, RebarStyle.Standard)
-                        If rebar5 Is Nothing = False And groupIds Is Nothing = False Then groupIds.Add((CType(rebar5, Autodesk.Revit.DB.Element)).Id)
+                        If rebar5 Is Nothing = False Then groupIds.Add((CType(rebar5, Autodesk.Revit.DB.Element)).Id)
                     End If
 
                     ' A group is made only when at least two bars were created, so a single bar

@@ -15,7 +15,7 @@ Public Class CalcFigure
     ''' </summary>
     Const nc As Double = 0.00001
     ''' <summary>
-    ''' Absolute tolerance used by CalcCross.
+    ''' Absolute tolerance used by CalcCross and AreLinesIntersecting.
     ''' </summary>
     Const nd As Double = 0.000001
     ''' <summary>
@@ -2490,12 +2490,14 @@ LABEL_0:
             Return False ' Lines are parallel, no intersection
         End If
 
-        ' Calculate the intersection parameter
+        ' Calculate the intersection parameters along each line
         Dim differenceVector As Autodesk.Revit.DB.XYZ = vector3 - vector1
-        Dim intersectionParameter As Double = differenceVector.DotProduct(crossProduct) / crossProduct.GetLength()
+        Dim intersectionParameter As Double = differenceVector.CrossProduct(direction2).DotProduct(crossProduct) / crossProduct.DotProduct(crossProduct)
+        Dim otherParameter As Double = differenceVector.CrossProduct(direction1).DotProduct(crossProduct) / crossProduct.DotProduct(crossProduct)
 
-        ' Check if the intersection is within the line segments
-        Return intersectionParameter >= 0 AndAlso intersectionParameter <= 1
+        ' Check if the intersection is inside both line segments; lines that only meet at an end,
+        ' as adjacent sides of a loop do at their corner, do not count
+        Return intersectionParameter > nd AndAlso intersectionParameter < 1 - nd AndAlso otherParameter > nd AndAlso otherParameter < 1 - nd
     End Function
     ''' <summary>
     ''' Get the start point of a family instance

@@ -73,6 +73,21 @@ Public Class SteelConversionTests
     End Sub
 
     ''' <summary>
+    ''' The beam-list member file (layout in SIRCADReadHAI.Access3GGThai): header entry 2 (level 2)
+    ''' holds one record from record 1, mark G1 on grid line Y2 from X1 to X2.
+    ''' </summary>
+    Private Shared Sub WriteBeamListFile(ByVal fileName As String)
+        Dim data(612 + 160 - 1) As Byte
+        BitConverter.GetBytes(1S).CopyTo(data, 2 * 6)           ' RecNum
+        BitConverter.GetBytes(1).CopyTo(data, 2 * 6 + 2)        ' HeadRec
+        ConversionTests.Field("G1", 32).CopyTo(data, 612)       ' Fugo
+        For Each field As Integer() In {New Integer() {32, 1}, New Integer() {34, 2}, New Integer() {44, 2}, New Integer() {46, 2}}
+            BitConverter.GetBytes(CShort(field(1))).CopyTo(data, 612 + field(0))   ' STX, STY (Sdx, Sdy between), ENX, ENY
+        Next
+        File.WriteAllBytes(fileName, data)
+    End Sub
+
+    ''' <summary>
     ''' With the steel column and steel girder options (lines 14 and 18) the member pass makes two
     ''' H columns at X1/Y2 and X2/Y2 from 1FL to 2FL and the H girder between them on 2FL.
     ''' </summary>
@@ -151,6 +166,36 @@ Public Class SteelConversionTests
             Finally
                 Commons.PartNameMap = savedPartNames
             End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A beam of the beam list placed after a sloped girder (record 54 with a DELNG of 100) starts
+    ''' from a blank girder record: it is a level beam, its type the storey and the mark alone.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertNewKeepsNothingOfTheGirderBeforeABeamListBeam()
+        Using job As New ConversionTests()
+            job.ReadJob({18}, Sub()
+                                  Dim memberFile As String = DataIO.ReadIn(FNAME.FA_SGHAI_DAT)
+                                  MemberConversionTests.WriteGirderMemberFile(memberFile, 54, 33)
+                                  Dim data As Byte() = File.ReadAllBytes(memberFile)
+                                  BitConverter.GetBytes(100.0F).CopyTo(data, 53 * 128 + 59)    ' DELNG
+                                  File.WriteAllBytes(memberFile, data)
+                                  WriteGirderSectionFiles(DataIO.ReadIn(EncodedStringTable.SgPointKey0()), DataIO.ReadIn(EncodedStringTable.SgStaKey0()))
+                                  WriteBeamListFile(DataIO.ReadIn(EncodedStringTable.DecodeAt18254Len16()))
+                              End Sub, MemberConversionTests.GirderPolygon(3103S, FNAME.FA_SGHAI_DAT, 54, ScadGlobal.HIYSta, 100, 400),
+                                       MemberConversionTests.GirderPolygon(3103S, EncodedStringTable.Ο(), 1, ScadGlobal.HIYSta, 100, 400))
+            Assert.Equal("G1", SIRCADdata.GGThai(2, 1).Fugo)
+            Dim doc As Document = ConversionTests.NewDocument()
+
+            Assert.True(ConvertSR.Convert_new())
+
+            Assert.Empty(job.errors)
+            Dim girders As List(Of FamilyInstance) = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralFraming).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
+            Assert.Equal(2, girders.Count)
+            Assert.NotEqual("2G1", girders(0).Symbol.Name)
+            Assert.Equal("2G1", girders(1).Symbol.Name)
         End Using
     End Sub
 

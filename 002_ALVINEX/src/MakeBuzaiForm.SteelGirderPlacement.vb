@@ -20,8 +20,9 @@ Partial Public Class MakeBuzaiForm
         Dim J_index3 As Integer = 0
         Dim J_index4 As Integer = 0
         Dim J_index5 As Integer = 0
-        ' Only this branch sets SGJ and J_index4. The other branch copies only the mark, plan
-        ' coordinates and levels from GGTH into SGH, leaving J_index4 at 0.
+        ' Only this branch reads SGH and SGJ from a girder record and sets J_index4. The other
+        ' branch starts both from the blank record 0, so nothing of the previous item stays, and
+        ' copies the mark, plan coordinates and levels from GGTH into SGH, leaving J_index4 at 0.
         If B_hFile = RibFileName Then
             Call AGhiRec(B_hRecno, J_index, J_index2, J_index3, J_index4)
             SGH = SGhai(J_index, J_index2, J_index3, J_index4)
@@ -29,6 +30,8 @@ Partial Public Class MakeBuzaiForm
         Else
             Call AIndNodeTN(B_hFile, B_hRecno, J_index3, J_index5)
             GGTH = GGThai(J_index3, J_index5)
+            SGH = SGhai(0, 0, 0, 0)
+            SGJ = SGjoi(0, 0, 0, 0)
             SGH.FUGO = GGTH.Fugo
             SGH.STX = GGTH.STX
             SGH.STY = GGTH.STY

@@ -2492,8 +2492,9 @@ LABEL_0:
 
         ' Calculate the intersection parameters along each line
         Dim differenceVector As Autodesk.Revit.DB.XYZ = vector3 - vector1
-        Dim intersectionParameter As Double = differenceVector.CrossProduct(direction2).DotProduct(crossProduct) / crossProduct.DotProduct(crossProduct)
-        Dim otherParameter As Double = differenceVector.CrossProduct(direction1).DotProduct(crossProduct) / crossProduct.DotProduct(crossProduct)
+        Dim crossSquared As Double = crossProduct.DotProduct(crossProduct)
+        Dim intersectionParameter As Double = differenceVector.CrossProduct(direction2).DotProduct(crossProduct) / crossSquared
+        Dim otherParameter As Double = differenceVector.CrossProduct(direction1).DotProduct(crossProduct) / crossSquared
 
         ' Check if the intersection is inside both line segments; lines that only meet at an end,
         ' as adjacent sides of a loop do at their corner, do not count

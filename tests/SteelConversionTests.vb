@@ -81,9 +81,10 @@ Public Class SteelConversionTests
         BitConverter.GetBytes(1S).CopyTo(data, 2 * 6)           ' RecNum
         BitConverter.GetBytes(1).CopyTo(data, 2 * 6 + 2)        ' HeadRec
         ConversionTests.Field("G1", 32).CopyTo(data, 612)       ' Fugo
-        For Each field As Integer() In {New Integer() {32, 1}, New Integer() {34, 2}, New Integer() {44, 2}, New Integer() {46, 2}}
-            BitConverter.GetBytes(CShort(field(1))).CopyTo(data, 612 + field(0))   ' STX, STY (Sdx, Sdy between), ENX, ENY
-        Next
+        BitConverter.GetBytes(1S).CopyTo(data, 612 + 32)        ' STX
+        BitConverter.GetBytes(2S).CopyTo(data, 612 + 34)        ' STY (Sdx, Sdy after)
+        BitConverter.GetBytes(2S).CopyTo(data, 612 + 44)        ' ENX
+        BitConverter.GetBytes(2S).CopyTo(data, 612 + 46)        ' ENY
         File.WriteAllBytes(fileName, data)
     End Sub
 
